@@ -1,0 +1,57 @@
+Partial Class frmSetup
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cboAccpacVersion As System.Windows.Forms.ComboBox
+    Friend WithEvents lblAccpacVersion As System.Windows.Forms.Label
+    Friend WithEvents btnSignOnTest As System.Windows.Forms.Button
+    Private WithEvents grpFastDBToolsTarget As System.Windows.Forms.GroupBox
+    Private WithEvents cboDatabaseName As System.Windows.Forms.ComboBox
+    Private WithEvents cboServerName As System.Windows.Forms.ComboBox
+    Private WithEvents lblDatabase As System.Windows.Forms.Label
+    Private WithEvents txtServerPassword As System.Windows.Forms.TextBox
+    Private WithEvents txtServerLoginID As System.Windows.Forms.TextBox
+    Private WithEvents lbPassword As System.Windows.Forms.Label
+    Private WithEvents lblTargetlLoginID As System.Windows.Forms.Label
+    Private WithEvents lblTargetServer As System.Windows.Forms.Label
+    Friend WithEvents btnServerSignonTest As System.Windows.Forms.Button
+    Friend WithEvents TabSQLDatabases As System.Windows.Forms.TabPage
+    Private WithEvents grpSqlDBTarget As System.Windows.Forms.GroupBox
+    Friend WithEvents btnBrowseSQLFile As System.Windows.Forms.Button
+    Private WithEvents txtSQLFile As System.Windows.Forms.TextBox
+    Private WithEvents lblSQLFile As System.Windows.Forms.Label
+    Friend WithEvents btnBrowseSQLDevice As System.Windows.Forms.Button
+    Private WithEvents txtSQLDevice As System.Windows.Forms.TextBox
+    Private WithEvents lblSQLDevice As System.Windows.Forms.Label
+    Friend WithEvents btnSQLServerSignonTest As System.Windows.Forms.Button
+    Private WithEvents cboSQLDatabaseName As System.Windows.Forms.ComboBox
+    Private WithEvents cboSQLServerName As System.Windows.Forms.ComboBox
+    Private WithEvents lblSQLDatabase As System.Windows.Forms.Label
+    Private WithEvents txtSQLServerPassword As System.Windows.Forms.TextBox
+    Private WithEvents txtSQLServerLoginID As System.Windows.Forms.TextBox
+    Private WithEvents lbSQLPassword As System.Windows.Forms.Label
+    Private WithEvents lbSQLLoginID As System.Windows.Forms.Label
+    Private WithEvents lblSQLServer As System.Windows.Forms.Label
+    Friend WithEvents LstSqlDB As System.Windows.Forms.ListBox
+    Friend WithEvents btnSqlDB_Add As System.Windows.Forms.Button
+    Friend WithEvents btnSQLDB_Remove As System.Windows.Forms.Button
+    Friend WithEvents lblAccpacDB As System.Windows.Forms.Label
+    Friend WithEvents chkUseFastDbTools As System.Windows.Forms.CheckBox
+    Friend WithEvents btnAccpacDB_New As System.Windows.Forms.Button
+    Friend WithEvents btnSqlDB_New As System.Windows.Forms.Button
+    Friend WithEvents grpFastDBLoadCredentials As System.Windows.Forms.GroupBox
+    Friend WithEvents cboAccpacLoginDB As System.Windows.Forms.ComboBox
+    Friend WithEvents cboAccpacDB_add As System.Windows.Forms.ComboBox
+    Private WithEvents grpFastDBCheckTarget As System.Windows.Forms.GroupBox
+    Friend WithEvents cboIntegrityCompany_Add As System.Windows.Forms.ComboBox
+    Friend WithEvents grpFastDBCheckCredentials As System.Windows.Forms.GroupBox
+    Private WithEvents lblTargetIntegrityServer As System.Windows.Forms.Label
+    Private WithEvents cboIntegrityServerName As System.Windows.Forms.ComboBox
+    Private WithEvents lblTargetlIntegrityLoginID As System.Windows.Forms.Label
+    Private WithEvents txtIntegrityServerLoginID As System.Windows.Forms.TextBox
+    Private WithEvents cboIntegrityDatabaseName As System.Windows.Forms.ComboBox
+    Private WithEvents lblIntegrityDatabase As System.Windows.Forms.Label
+    Friend WithEvents btnIntegrityServerSignonTest As System.Windows.Forms.Button
+    Private WithEvents txtIntegrityServerPassword As System.Windows.Forms.TextBox
+    Private WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents btnIntegrityAccpacDB_New As System.Windows.Forms.Button
+End Class
