@@ -303,6 +303,14 @@ Public Class SignOn53
 
     End Function
 
+    Public Function DumpCompany(ByVal myFolderDir As String, ByVal orgID As String, ByVal credentials As Credentials) As Boolean
+        Throw New NotImplementedException("issue 7")
+    End Function
+
+    Public Function DataIntegrity(ByVal clean As Boolean, ByVal credentials As Credentials, ByVal callback As Func(Of TestEvent, Boolean), ByVal testResults As TestResults) As Boolean
+        Throw New NotImplementedException("issue 9")
+    End Function
+
 #End Region        'Construction and Destruction 
 
 #Region " Other Stuff "
