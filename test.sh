@@ -10,9 +10,13 @@ dotnet build -nologo -v q 001_SOXBackup/SOXBackup.Tests/SOXBackup.Tests.vbproj |
 dotnet build -nologo -v q 002_LansaTraDBTestLib/LansaTraDBTestLib.Tests/LansaTraDBTestLib.Tests.csproj || exit 1
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 
-# Sage 300 stand-in: a sample site for the tests.
-rm -rf "$root/.tools/site"
-stubs/Sage300/setup-site.sh "$root/.tools/site" >/dev/null || exit 1
+# SQL Server stand-in on 127.0.0.1 (stopped when the tests end) and the Sage 300 stand-in's sample
+# site, whose organisations live there. The tests find the server through SOX_SQL_SERVER.
+export SOX_SQL_SERVER="127.0.0.1,${SOX_SQL_PORT:-14330}" SOX_SQL_PASSWORD="Sox-Test-1"
+rm -rf "$root/.tools/sql" "$root/.tools/site"
+stubs/SqlServer/start.sh "$root/.tools/sql" "${SOX_SQL_PORT:-14330}" "$SOX_SQL_PASSWORD" || exit 1
+trap 'kill $(cat "$root/.tools/sql/server.pid")' EXIT
+stubs/Sage300/setup-site.sh "$root/.tools/site" "$SOX_SQL_SERVER" sa "$SOX_SQL_PASSWORD" >/dev/null || exit 1
 
 passed=0; failed=0
 run() {
