@@ -6,8 +6,9 @@ cd "$(dirname "$0")"
 root=$(pwd)
 export MONO_IOMAP=all
 
-dotnet build -nologo -v q 001_SOXBackup/SOXBackup.Tests/SOXBackup.Tests.vbproj || exit 1
-dotnet build -nologo -v q 002_LansaTraDBTestLib/LansaTraDBTestLib.Tests/LansaTraDBTestLib.Tests.csproj || exit 1
+for project in 001_SOXBackup/SOXBackup.Tests/SOXBackup.Tests.vbproj 002_LansaTraDBTestLib/LansaTraDBTestLib.Tests/LansaTraDBTestLib.Tests.csproj; do
+  out=$(dotnet build -nologo -v q "$project" 2>&1) || { echo "$out"; exit 1; }
+done
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 
 # SQL Server stand-in on 127.0.0.1 (stopped when the tests end) and the Sage 300 stand-in's sample

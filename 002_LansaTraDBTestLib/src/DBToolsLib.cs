@@ -251,14 +251,14 @@ namespace LansaTra.DBToolsLib {
 
     private static void LoadRows(SqlConnection conn, DCTTABLE table, string dataFile, int batchSize) {
       using (StreamReader reader = new StreamReader(dataFile)) {
-        List<string> header = ParseCsvLine(reader.ReadLine());
+        List<string> header = ParseCsvLine(ReadRecord(reader));
         List<DCTFIELD> fields = header.Select(table.getField).ToList();
         string sql = String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", table.name,
           String.Join(", ", header.Select(h => "[" + h + "]")), String.Join(", ", header.Select((h, i) => "@p" + i)));
         Execute(conn, "BEGIN TRANSACTION");
         int rows = 0;
         string line;
-        while ((line = reader.ReadLine()) != null) {
+        while ((line = ReadRecord(reader)) != null) {
           List<string> values = ParseCsvLine(line);
           using (SqlCommand cmd = new SqlCommand(sql, conn)) {
             for (int i = 0; i < fields.Count; ++i)
@@ -312,7 +312,21 @@ namespace LansaTra.DBToolsLib {
     }
 
     /// <summary>
-    /// Splits one CSV line; a quoted field may hold commas and doubled quotes, and an empty
+    /// One CSV record: a quoted value may go on over several lines.
+    /// </summary>
+    private static string ReadRecord(StreamReader reader) {
+      string record = reader.ReadLine();
+      while (record != null && record.Count(c => c == '"') % 2 == 1) {
+        string next = reader.ReadLine();
+        if (next == null)
+          break;
+        record += "\n" + next;
+      }
+      return record;
+    }
+
+    /// <summary>
+    /// Splits one CSV record; a quoted field may hold commas and doubled quotes, and an empty
     /// unquoted field is null.
     /// </summary>
     private static List<string> ParseCsvLine(string line) {
