@@ -100,9 +100,7 @@ namespace LansaTra.DBTestLib {
               string sMsg = String.Format("{0}: {1} '{2}' does not exist.",
                 cntxt.getLogFieldValues(t, oRdr), sLabel, TestContext.rdrGetFieldAsString(oRdr, "GL_ACCOUNT_VALUE"));
               cntxt.AppendLine(2, sMsg);
-              // This uses a post-increment, so the count passed to the check is one less than in
-              // the other tests. Logging therefore stops one row later here.
-              if (maxErrorsLogged(errCount++))
+              if (maxErrorsLogged(++errCount))
                 break;
             }
             sumErrorsLogged(errCount);

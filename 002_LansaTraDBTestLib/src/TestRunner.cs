@@ -59,7 +59,12 @@ namespace LansaTra.DBTestLib {
           BaseTest test = (BaseTest)Activator.CreateInstance(testType);
           test.cntxt = cntxt;
           test.app = app;
-          test.performTests();
+          try {
+            test.performTests();
+          }
+          catch (Exception ex) {
+            cntxt.AppendLine(2, String.Format("ERROR: {0} ({1}): {2}", testType.Name, app.id, ex.Message));
+          }
           results.totalTests += test.numTests;
           results.totalErrors += test.numErrors;
         }
