@@ -17,6 +17,20 @@ Public Class StartTests
         form.GetType().GetMethod(sHandler, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(Object), GetType(EventArgs)}, Nothing).Invoke(form, {form, EventArgs.Empty})
     End Sub
 
+    ''' <summary>
+    ''' A control of the form by its name, also one the form keeps private.
+    ''' </summary>
+    Friend Shared Function Find(Of T As Control)(form As Form, sName As String) As T
+        Return CType(form.Controls.Find(sName, True).Single(), T)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the button as the user does, also while the window is not on the screen.
+    ''' </summary>
+    Friend Shared Sub Click(button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
+
     <Fact>
     Public Sub TheWindowLoadsTheLastSettingsFileAndTheOrganisations()
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "StartTests.xml")

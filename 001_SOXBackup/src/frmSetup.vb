@@ -251,17 +251,221 @@ Partial Public Class frmSetup
         Return MessageBox.Show(ex.Message, _mySettings.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Function
 
+    ''' <summary>
+    ''' The SQL Server instances of this computer, as their setup records them in the registry:
+    ''' "(local)" for the default instance, "(local)\NAME" for a named one.
+    ''' </summary>
     Private ReadOnly Property ServerNames As List(Of String)
         Get
-            Throw New NotImplementedException("issue 6")
+            If _serverNames Is Nothing Then
+                _serverNames = New List(Of String)
+                Using instances As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Microsoft SQL Server\Instance Names\SQL")
+                    If instances IsNot Nothing Then
+                        For Each sInstance As String In instances.GetValueNames()
+                            _serverNames.Add(If(sInstance.ToUpper() = "MSSQLSERVER", "(local)", "(local)\" & sInstance))
+                        Next
+                    End If
+                End Using
+            End If
+            Return _serverNames
         End Get
     End Property
 
+    ''' <summary>
+    ''' The databases of the server; a failure to connect is the caller's to show.
+    ''' </summary>
     Private Function Databases(sServer As String, sLogin As String, sPassword As String) As List(Of String)
-        Throw New NotImplementedException("issue 6")
+        Dim result As New List(Of String)
+        Using conn As New SqlClient.SqlConnection(_myTools.BuildConnectionString(sServer, sLogin, sPassword, "master"))
+            conn.Open()
+            Using rdr As SqlClient.SqlDataReader = New SqlClient.SqlCommand("SELECT name FROM sys.databases ORDER BY name", conn).ExecuteReader()
+                While rdr.Read()
+                    result.Add(rdr.GetString(0))
+                End While
+            End Using
+        End Using
+        Return result
     End Function
 
     Private Function SqldbCredentialsValid(bDatabaseRequired As Boolean) As Boolean
-        Throw New NotImplementedException("issue 6")
+        If cboSQLServerName.Text = String.Empty Then
+            MsgBox(String.Format(My.Resources.ERROR_BLANK, lblSQLServer.Text), MsgBoxStyle.Exclamation, Text)
+            Return False
+        End If
+        If txtSQLServerLoginID.Text = String.Empty Then
+            MsgBox(String.Format(My.Resources.ERROR_BLANK, lbSQLLoginID.Text), MsgBoxStyle.Exclamation, Text)
+            Return False
+        End If
+        If bDatabaseRequired AndAlso cboSQLDatabaseName.Text = String.Empty Then
+            MsgBox(String.Format(My.Resources.ERROR_BLANK, lblSQLDatabase.Text), MsgBoxStyle.Exclamation, Text)
+            Return False
+        End If
+        Return True
     End Function
+
+    Private Sub btnSqlDB_Add_Click(sender As Object, e As EventArgs) Handles btnSqlDB_Add.Click
+        If Not SqldbCredentialsValid(True) Then
+            Exit Sub
+        End If
+        Dim myDatabase As New MSSQLDatabase With {
+            .Name = cboSQLDatabaseName.Text,
+            .ServerName = cboSQLServerName.Text,
+            .UserID = txtSQLServerLoginID.Text,
+            .ClearPassword = txtSQLServerPassword.Text,
+            .Database = cboSQLDatabaseName.Text,
+            .FileDevice = txtSQLDevice.Text,
+            .FilePath = txtSQLFile.Text}
+        ' Stored before the list changes, so Add/Update of a listed database updates its entry.
+        _dMssqlDatabases(myDatabase.Key) = myDatabase
+        If AddListItem(LstSqlDB, myDatabase.Key) Then
+            ClearSqldbSettings()
+        End If
+    End Sub
+
+    Private Sub btnSQLDB_Remove_Click(sender As Object, e As EventArgs) Handles btnSQLDB_Remove.Click
+        Dim sKey As String = String.Empty
+        If LstSqlDB.Text <> String.Empty Then
+            sKey = CStr(LstSqlDB.Items.Item(LstSqlDB.SelectedIndex))
+        End If
+        RemoveListItem(LstSqlDB)
+        _dMssqlDatabases.Remove(sKey)
+        If LstSqlDB.Items.Count = 0 Then
+            ClearSqldbSettings()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the chosen company with its fast DB tools credentials, which only the edition that
+    ''' has the fast DB tools uses.
+    ''' </summary>
+    Private Sub LstAccpacDB_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LstAccpacDB.SelectedIndexChanged
+        Dim sCompany As String = String.Empty
+        If LstAccpacDB.Text <> String.Empty Then
+            sCompany = CStr(LstAccpacDB.Items.Item(LstAccpacDB.SelectedIndex))
+        End If
+        cboAccpacDB_add.Text = sCompany
+        cboAccpacDB_add.Tag = sCompany
+        If _licenseInformation.ProductCode = "100009" Then
+            SetUseFastDbToolsFields(sCompany)
+        Else
+            chkUseFastDbTools.Checked = False
+            chkUseFastDBTools_CheckedChanged()
+        End If
+    End Sub
+
+    Private Sub btnSignOnTest_Click(sender As Object, e As EventArgs) Handles btnSignOnTest.Click
+        Dim sPrompt As String
+        Me.Enabled = False
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            _myTools.LogClear()
+            _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, btnSignOnTest.Text), EventLogEntryType.Information)
+            Dim session As SignOn53 = SignOnToAccpac(txtAccpacUser.Text, txtAccpacPass.Text, cboAccpacLoginDB.Text, cboAccpacVersion.Text)
+            If session IsNot Nothing Then
+                session.SignMeOff()
+                sPrompt = String.Format(My.Resources.MSG_SUCCEEDED, btnSignOnTest.Text)
+                _myTools.LogIt(sPrompt, EventLogEntryType.Information)
+                MsgBox(sPrompt, MsgBoxStyle.Information, _mySettings.ProductName)
+            Else
+                sPrompt = String.Format(My.Resources.MSG_FAILED, btnSignOnTest.Text)
+                _myTools.LogIt(sPrompt, EventLogEntryType.Information)
+                MsgBox(sPrompt & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
+            End If
+        Finally
+            Me.Cursor = Cursors.Default
+            Me.Enabled = True
+        End Try
+    End Sub
+
+    Private Sub btnServerSignonTest_Click(sender As Object, e As EventArgs) Handles btnServerSignonTest.Click
+        Dim sqlConn As SqlClient.SqlConnection
+        Dim sPrompt As String
+        If Not FastDbToolsCredentialsValid() Then Exit Sub
+        Me.Enabled = False
+        Me.Cursor = Cursors.WaitCursor
+        sqlConn = New SqlClient.SqlConnection(_myTools.BuildConnectionString(cboServerName.Text, txtServerLoginID.Text, txtServerPassword.Text, cboDatabaseName.Text))
+        Try
+            _myTools.LogClear()
+            _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, btnServerSignonTest.Text), EventLogEntryType.Information)
+            sqlConn.Open()
+            sPrompt = String.Format(My.Resources.MSG_SUCCEEDED, btnServerSignonTest.Text)
+            _myTools.LogIt(sPrompt, EventLogEntryType.Information)
+            MsgBox(sPrompt, MsgBoxStyle.Information, _mySettings.ProductName)
+        Catch ex As Exception
+            _myTools.LogIt(ex.Message, EventLogEntryType.Information)
+            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, btnServerSignonTest.Text), EventLogEntryType.Information)
+            MsgBox(String.Format(My.Resources.MSG_FAILED, btnServerSignonTest.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
+        Finally
+            SqlClient.SqlConnection.ClearPool(sqlConn)
+            Me.Cursor = Cursors.Default
+            Me.Enabled = True
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens another settings file and shows it; it becomes the file the next start opens.
+    ''' </summary>
+    Private Sub btnSettingsFile_Click(sender As Object, e As EventArgs) Handles btnSettingsFile.Click
+        OpenFileDialog1.FileName = txtSettingsFile.Text
+        OpenFileDialog1.CheckFileExists = True
+        If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
+            txtSettingsFile.Text = OpenFileDialog1.FileName
+            _mySettings = ReadSettings()
+            UpdateForm()
+            My.Settings.LAST_XML_FILE = txtSettingsFile.Text
+            My.Settings.Save()
+        End If
+    End Sub
+
+    Private Sub cboServerName_DropDown(sender As Object, e As EventArgs) Handles cboServerName.DropDown
+        Application.DoEvents()
+        cboServerName.Items.Clear()
+        For Each servername As String In ServerNames
+            cboServerName.Items.Add(servername)
+        Next
+    End Sub
+
+    Private Sub cboDatabaseName_DropDown(sender As Object, e As EventArgs) Handles cboDatabaseName.DropDown
+        Try
+            cboDatabaseName.Items.Clear()
+            For Each sDb As String In Databases(cboServerName.Text, txtServerLoginID.Text, txtServerPassword.Text)
+                cboDatabaseName.Items.Add(sDb)
+            Next
+        Catch ex As Exception
+            cboDatabaseName.IntegralHeight = Not cboDatabaseName.IntegralHeight
+            cboDatabaseName.IntegralHeight = Not cboDatabaseName.IntegralHeight
+            BeginInvoke(New ResultProvider(Of DialogResult)(Function() ShowDBLookupError(ex)))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The organisation lists are read again from Sage 300's Database Setup; the typed text stays.
+    ''' </summary>
+    Private Sub cboOrganisations_DropDown(sender As Object, e As EventArgs) Handles cboAccpacDB_add.DropDown, cboIntegrityCompany_Add.DropDown
+        Dim sCompany As String = cboAccpacDB_add.Text
+        Dim sIntegrityCompany As String = cboIntegrityCompany_Add.Text
+        LoadOrgs()
+        cboAccpacDB_add.Text = sCompany
+        cboIntegrityCompany_Add.Text = sIntegrityCompany
+    End Sub
+
+    Private Sub NumericBox_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFtpPort.KeyDown, txtFileSize.KeyDown, txtNumberOfArchives.KeyDown, txtDaysToKeepIntegirtyLogs.KeyDown
+        IsKeyNonNumeric(e.KeyCode)
+    End Sub
+
+    Private Sub NumericBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtFtpPort.KeyPress, txtFileSize.KeyPress, txtNumberOfArchives.KeyPress, txtDaysToKeepIntegirtyLogs.KeyPress
+        If _nonNumberEntered = True Then
+            e.Handled = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A box left blank goes back to the value kept in its Tag.
+    ''' </summary>
+    Private Sub CountBox_Leave(sender As Object, e As EventArgs) Handles txtNumberOfArchives.Leave, txtDaysToKeepIntegirtyLogs.Leave
+        Dim box As TextBox = CType(sender, TextBox)
+        If box.Text = String.Empty Then
+            box.Text = CStr(box.Tag)
+        End If
+    End Sub
 End Class

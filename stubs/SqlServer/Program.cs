@@ -4,7 +4,8 @@
 // row counts and errors) and carries out for real the few statements and procedures they call
 // (see Session.cs). Not Microsoft's code.
 //
-// Usage: SqlServerStandIn --port 14330 --data DIR [--user sa] [--password PASSWORD]
+// Usage: SqlServerStandIn --port 14330 --data DIR [--user sa] [--password PASSWORD] [--instance STANDIN]
+// Like SQL Server Browser, it tells clients on UDP 1434 (loopback) which port the instance uses.
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -13,7 +14,7 @@ namespace SqlServerStandIn;
 
 public static class Program {
   public static int Main(string[] args) {
-    var options = new Dictionary<string, string> { ["--port"] = "14330", ["--data"] = "data", ["--user"] = "sa", ["--password"] = "sa" };
+    var options = new Dictionary<string, string> { ["--port"] = "14330", ["--data"] = "data", ["--user"] = "sa", ["--password"] = "sa", ["--instance"] = "STANDIN" };
     for (int i = 0; i + 1 < args.Length; i += 2)
       options[args[i]] = args[i + 1];
     var server = new Server(Path.GetFullPath(options["--data"]), options["--user"], options["--password"]);
@@ -21,9 +22,34 @@ public static class Program {
     var listener = new TcpListener(IPAddress.Loopback, int.Parse(options["--port"]));
     listener.Start();
     Console.WriteLine($"SQL Server stand-in listening on 127.0.0.1,{options["--port"]}, data in {server.DataFolder}");
+    foreach (IPAddress address in new[] { IPAddress.Loopback, IPAddress.IPv6Loopback })
+      new Thread(() => Browser(address, options["--instance"], options["--port"])) { IsBackground = true }.Start();
     while (true) {
       TcpClient client = listener.AcceptTcpClient();
       new Thread(() => new Connection(server, client).Run()) { IsBackground = true }.Start();
+    }
+  }
+
+  /// <summary>
+  /// Answers SSRP requests for this instance (or for all instances) with its TCP port.
+  /// </summary>
+  private static void Browser(IPAddress address, string instance, string port) {
+    UdpClient udp;
+    try {
+      udp = new UdpClient(new IPEndPoint(address, 1434));
+    }
+    catch (SocketException ex) {
+      Console.WriteLine($"No instance lookups on {address}: {ex.Message}");
+      return;
+    }
+    byte[] answer = Encoding.ASCII.GetBytes($"ServerName;{Dns.GetHostName()};InstanceName;{instance};IsClustered;No;Version;15.0.2000.5;tcp;{port};;");
+    byte[] reply = new byte[] { 5, (byte)answer.Length, (byte)(answer.Length >> 8) }.Concat(answer).ToArray();
+    while (true) {
+      IPEndPoint from = null;
+      byte[] request = udp.Receive(ref from);
+      string asked = request.Length > 1 ? Encoding.ASCII.GetString(request, 1, request.Length - 1).TrimEnd('\0') : "";
+      if (request.Length > 0 && (request[0] is 2 or 3 || (request[0] == 4 && asked.Equals(instance, StringComparison.OrdinalIgnoreCase))))
+        udp.Send(reply, reply.Length, from);
     }
   }
 }

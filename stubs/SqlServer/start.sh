@@ -1,6 +1,7 @@
 #!/bin/bash
 # Part of the SQL Server stand-in (see Program.cs): builds it when needed and starts it in the
-# background on 127.0.0.1. Usage: start.sh DATA_FOLDER [PORT] [SA_PASSWORD]
+# background on 127.0.0.1 and records its instance (STANDIN) in the registry, where SQL Server's
+# setup records the instances of a computer. Usage: start.sh DATA_FOLDER [PORT] [SA_PASSWORD]
 # Stop it with: kill $(cat DATA_FOLDER/server.pid)
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
@@ -8,7 +9,9 @@ data=$(mkdir -p "$1" && cd "$1" && pwd)
 port=${2:-14330}
 password=${3:-sa}
 dll="$here/bin/Release/net10.0/SqlServerStandIn.dll"
-[ -f "$dll" ] || dotnet build -nologo -v q -c Release "$here/SqlServerStandIn.csproj" >/dev/null
+dotnet build -nologo -v q -c Release "$here/SqlServerStandIn.csproj" >/dev/null
+echo 'Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Microsoft SQL Server\Instance Names\SQL", "STANDIN", "MSSQL15.STANDIN");' > "$data/register.cs"
+csharp "$data/register.cs"
 nohup dotnet "$dll" --port "$port" --data "$data" --user sa --password "$password" > "$data/server.log" 2>&1 &
 echo $! > "$data/server.pid"
 for i in $(seq 1 100); do
