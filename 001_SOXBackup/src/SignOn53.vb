@@ -303,8 +303,28 @@ Public Class SignOn53
 
     End Function
 
+    ''' <summary>
+    ''' With fast DB tools credentials the company is dumped straight through SQL; otherwise by Sage
+    ''' 300's own Database Dump of the organisation, which writes the same layout.
+    ''' </summary>
     Public Function DumpCompany(ByVal myFolderDir As String, ByVal orgID As String, ByVal credentials As Credentials) As Boolean
-        Throw New NotImplementedException("issue 7")
+        If credentials.ServerName <> String.Empty Then
+            Return FastDumpCompany(myFolderDir, credentials)
+        End If
+        Dim myTimer As Stopwatch = Stopwatch.StartNew()
+        Try
+            _myTools.LogIt(String.Format(My.Resources.MSG_DBDUMP_STARTED, orgID), EventLogEntryType.Information)
+            Directory.CreateDirectory(myFolderDir)
+            Session.DumpDatabase(orgID, myFolderDir)
+            myTimer.[Stop]()
+            _myTools.LogIt(String.Format(My.Resources.MSG_DBDUMP_COMPLETED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
+            Return True
+        Catch ex As Exception
+            myTimer.[Stop]()
+            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
+            _myTools.LogIt(String.Format(My.Resources.ERROR_DBDUMP_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            Return False
+        End Try
     End Function
 
     Public Function DataIntegrity(ByVal clean As Boolean, ByVal credentials As Credentials, ByVal callback As Func(Of TestEvent, Boolean), ByVal testResults As TestResults) As Boolean

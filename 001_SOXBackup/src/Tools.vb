@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Net
 Imports System.Reflection
 Imports LansaTra.AccpacAPI
 
@@ -244,14 +245,17 @@ Public Class Tools
         Return True
     End Function
 
+    ''' <summary>
+    ''' 7-Zip's folder, as its installer records it in the registry.
+    ''' </summary>
     Public ReadOnly Property SevenZipPath As String
         Get
-            Return Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
+            Return If(TryCast(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\7-Zip", "Path", Nothing), String), String.Empty)
         End Get
     End Property
 
     ''' <summary>
-    ''' 7-Zip's 7z.exe is installed beside the program.
+    ''' 7-Zip's 7z.exe is installed.
     ''' </summary>
     Public Function SevenZipExists() As Boolean
         Return File.Exists(Path.Combine(SevenZipPath, "7z.exe"))
@@ -276,21 +280,234 @@ Public Class Tools
         End Get
     End Property
 
+    ''' <summary>
+    ''' Maps the drive to the shared folder with "net use", as a user would; True when net
+    ''' succeeds.
+    ''' </summary>
+    Public Function MapDrive(sDrive As String, sFolder As String) As Boolean
+        Return RunProgram("net", String.Format("use {0} ""{1}""", sDrive, sFolder)) = 0
+    End Function
+
+    ''' <summary>
+    ''' Removes the drive's mapping; a drive that is not mapped (net's answer 2) counts as done.
+    ''' </summary>
     Public Function UnMapDrive(sDrive As String) As Boolean
-        Throw New NotImplementedException("issue 7")
+        Dim nExit As Integer = RunProgram("net", String.Format("use {0} /delete", sDrive))
+        Return nExit = 0 OrElse nExit = 2
     End Function
 
+    ''' <summary>
+    ''' Runs a program, logs what it writes, and answers its exit code (-1 when it cannot start).
+    ''' </summary>
+    Private Function RunProgram(sProgram As String, sArguments As String) As Integer
+        Try
+            Dim info As New ProcessStartInfo(sProgram, sArguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .CreateNoWindow = True}
+            Using proc As Process = Process.Start(info)
+                Dim sOutput As String = proc.StandardOutput.ReadToEnd() & proc.StandardError.ReadToEnd()
+                proc.WaitForExit()
+                For Each sLine As String In sOutput.Split({ControlChars.Lf, ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
+                    LogIt("    " & sLine, EventLogEntryType.Information)
+                Next
+                Return proc.ExitCode
+            End Using
+        Catch ex As Exception
+            LogIt(ex.Message, EventLogEntryType.Error)
+            Return -1
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Backs the MSSQL database up with T-SQL BACKUP DATABASE to its file device (a file on the
+    ''' server) or else its file, and copies the backup into the dump folder; with neither, the
+    ''' backup is written there as DATABASE.bak.
+    ''' </summary>
     Public Function BackupSQLDatabase(sFolder As String, database As MSSQLDatabase) As Boolean
-        Throw New NotImplementedException("issue 7")
+        Dim sBackupFile As String = If(database.FileDevice <> String.Empty, database.FileDevice, database.FilePath)
+        If sBackupFile = String.Empty Then
+            sBackupFile = Path.Combine(sFolder, database.Database & ".bak")
+        End If
+        Dim sStep As String = String.Format(My.Resources.MSG_SQL_BACKUP, database.Database, sBackupFile)
+        Dim timer As Stopwatch = Stopwatch.StartNew()
+        LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
+        Try
+            Using conn As New SqlClient.SqlConnection(BuildConnectionString(database.ServerName, database.UserID, database.ClearPassword, "master"))
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand("BACKUP DATABASE [" & database.Database.Replace("]", "]]") & "] TO DISK = @file WITH INIT", conn)
+                cmd.Parameters.AddWithValue("@file", sBackupFile)
+                cmd.CommandTimeout = 0
+                cmd.ExecuteNonQuery()
+            End Using
+            Dim sCopy As String = Path.Combine(sFolder, Path.GetFileName(sBackupFile))
+            If Path.GetFullPath(sCopy) <> Path.GetFullPath(sBackupFile) Then
+                Directory.CreateDirectory(sFolder)
+                File.Copy(sBackupFile, sCopy, True)
+            End If
+            timer.Stop()
+            LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep) & " " & String.Format(My.Resources.MSG_TOTAL_TIME, ElapsedTime(timer)), EventLogEntryType.Information)
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
+            Return False
+        End Try
     End Function
 
+    ''' <summary>
+    ''' Compresses the folder (the folder itself, so the archive holds it by name) with 7-Zip into
+    ''' volumes ARCHIVE.001, ARCHIVE.002... of the given size (e.g. 100m).
+    ''' </summary>
     Public Function CompressFolder(sFolder As String, sArchive As String, sVolumeSize As String) As Boolean
-        Throw New NotImplementedException("issue 7")
+        Dim sStep As String = String.Format(My.Resources.MSG_COMPRESS, sFolder, sArchive)
+        If Not SevenZipExists() Then
+            LogIt(String.Format(My.Resources.ERROR_SEVEN_ZIP_MISSING, Application.ProductName), EventLogEntryType.Error)
+            Return False
+        End If
+        LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
+        For Each sOld As String In Directory.GetFiles(Path.GetDirectoryName(sArchive), Path.GetFileName(sArchive) & ".*")
+            File.Delete(sOld)
+        Next
+        If RunProgram(Path.Combine(SevenZipPath, "7z.exe"), String.Format("a -t7z -y -v{0} ""{1}"" ""{2}""", sVolumeSize, sArchive, sFolder)) <> 0 Then
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
+            Return False
+        End If
+        LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Sends the file to the job's FTP or SFTP server; failures are logged, successes too unless
+    ''' bLogErrorsOnly.
+    ''' </summary>
     Public Function Upload(sLocalFile As String, sRemoteFile As String, bLogErrorsOnly As Boolean) As Boolean
-        Throw New NotImplementedException("issue 7")
+        Dim sStep As String = String.Format(My.Resources.MSG_UPLOAD, sRemoteFile)
+        Try
+            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, "STOR", sRemoteFile, sLocalFile)
+            If Not bLogErrorsOnly Then
+                LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+            End If
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Warning)
+            Return False
+        End Try
     End Function
+
+    ''' <summary>
+    ''' Deletes a file of the job's server; True when it is gone, also when it was not there.
+    ''' </summary>
+    Public Function DeleteRemoteFile(sRemoteFile As String) As Boolean
+        Try
+            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, "DELE", sRemoteFile, Nothing)
+            Return True
+        Catch ex As WebException When TypeOf ex.Response Is FtpWebResponse AndAlso CType(ex.Response, FtpWebResponse).StatusCode = FtpStatusCode.ActionNotTakenFileUnavailable
+            Return True
+        Catch ex As Renci.SshNet.Common.SftpPathNotFoundException
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' One request to an FTP (FTPS with SSL) or SFTP server, in the remote folder: LIST answers the
+    ''' folder's file names, STOR sends sLocalFile, RETR fetches into sLocalFile, DELE deletes. The
+    ''' exchange is written to FtpLogFile; a failure throws.
+    ''' </summary>
+    Private Function Transfer(sServer As String, nProtocol As Integer, sUser As String, sPassword As String, sPort As String, bEnableSsl As Boolean, sRemotePath As String, sCommand As String, sRemoteFile As String, sLocalFile As String) As List(Of String)
+        Dim sFolder As String = If(sRemotePath, String.Empty).Trim("/"c)
+        Dim log As New IO.StringWriter
+        log.WriteLine("{0:yyyy-MM-dd HH:mm:ss} {1} {2}:{3} /{4} {5} {6}", Now, If(nProtocol = SOXBackupSettings.PROTOCOL_SFTP, "SFTP", If(bEnableSsl, "FTPS", "FTP")), sServer, sPort, sFolder, sCommand, sRemoteFile)
+        Try
+            If nProtocol = SOXBackupSettings.PROTOCOL_SFTP Then
+                Using sftp As New Renci.SshNet.SftpClient(sServer, CInt(sPort), sUser, sPassword)
+                    sftp.Connect()
+                    log.WriteLine("Connected: {0}", sftp.ConnectionInfo.ServerVersion)
+                    Dim sRemote As String = "/" & sFolder & If(sFolder = String.Empty, "", "/") & sRemoteFile
+                    Select Case sCommand
+                        Case "LIST"
+                            Return sftp.ListDirectory("/" & sFolder).Where(Function(f) Not f.IsDirectory).Select(Function(f) f.Name).ToList()
+                        Case "STOR"
+                            Using stream As FileStream = File.OpenRead(sLocalFile)
+                                sftp.UploadFile(stream, sRemote, True)
+                            End Using
+                        Case "RETR"
+                            Using stream As FileStream = File.Create(sLocalFile)
+                                sftp.DownloadFile(sRemote, stream)
+                            End Using
+                        Case "DELE"
+                            sftp.DeleteFile(sRemote)
+                    End Select
+                    log.WriteLine("Done.")
+                End Using
+                Return New List(Of String)
+            End If
+            Dim request As FtpWebRequest = CType(WebRequest.Create(String.Format("ftp://{0}:{1}/{2}{3}{4}", sServer, sPort, sFolder, If(sFolder = String.Empty, "", "/"), sRemoteFile)), FtpWebRequest)
+            request.Credentials = New NetworkCredential(sUser, sPassword)
+            request.EnableSsl = bEnableSsl
+            request.UseBinary = True
+            request.UsePassive = True
+            request.KeepAlive = False
+            request.Method = If(sCommand = "LIST", WebRequestMethods.Ftp.ListDirectory, If(sCommand = "STOR", WebRequestMethods.Ftp.UploadFile, If(sCommand = "RETR", WebRequestMethods.Ftp.DownloadFile, WebRequestMethods.Ftp.DeleteFile)))
+            If sCommand = "STOR" Then
+                Using source As FileStream = File.OpenRead(sLocalFile), target As Stream = request.GetRequestStream()
+                    source.CopyTo(target)
+                End Using
+            End If
+            Dim names As New List(Of String)
+            Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
+                log.WriteLine(response.BannerMessage)
+                log.WriteLine(response.WelcomeMessage)
+                Using stream As Stream = response.GetResponseStream()
+                    If sCommand = "RETR" Then
+                        Using target As FileStream = File.Create(sLocalFile)
+                            stream.CopyTo(target)
+                        End Using
+                    ElseIf sCommand = "LIST" Then
+                        Using reader As New StreamReader(stream)
+                            names.AddRange(reader.ReadToEnd().Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) n.Substring(n.LastIndexOf("/"c) + 1)))
+                        End Using
+                    End If
+                End Using
+                log.WriteLine("{0} {1}", CInt(response.StatusCode), response.StatusDescription)
+            End Using
+            Return names
+        Catch ex As Exception
+            log.WriteLine("Failed: {0}", ex.Message)
+            Throw
+        Finally
+            File.AppendAllText(FtpLogFile, log.ToString())
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Sends a message through the SMTP server (SSL when asked, signed in when an account is
+    ''' given); the exchange is written to EmailLogFile and a failure throws.
+    ''' </summary>
+    Public Sub SendMail(sTo As String, sFrom As String, sServer As String, nPort As Integer, sSubject As String, sBody As String, bEnableSsl As Boolean, sAccount As String, sPassword As String, attachments As IEnumerable(Of String))
+        Dim log As New IO.StringWriter
+        log.WriteLine("{0:yyyy-MM-dd HH:mm:ss} SMTP {1}:{2} SSL={3} from {4} to {5}: {6}", Now, sServer, nPort, bEnableSsl, sFrom, sTo, sSubject)
+        Try
+            Using client As New Mail.SmtpClient(sServer, nPort), message As New Mail.MailMessage(sFrom, sTo.Replace(";", ","), sSubject, sBody)
+                client.EnableSsl = bEnableSsl
+                If sAccount <> String.Empty Then
+                    client.Credentials = New NetworkCredential(sAccount, sPassword)
+                End If
+                For Each sFile As String In attachments
+                    message.Attachments.Add(New Mail.Attachment(sFile))
+                    log.WriteLine("Attached {0}", sFile)
+                Next
+                client.Send(message)
+                log.WriteLine("Sent.")
+            End Using
+        Catch ex As Exception
+            log.WriteLine("Failed: {0}{1}", ex.Message, If(ex.InnerException IsNot Nothing, " (" & ex.InnerException.Message & ")", ""))
+            Throw
+        Finally
+            File.AppendAllText(EmailLogFile, log.ToString())
+        End Try
+    End Sub
 
     Public Function List(sServer As String, nProtocol As Integer, sUser As String, sPassword As String, sPort As String, bEnableSsl As Boolean, sRemotePath As String, bLog As Boolean, errorLevel As EventLogEntryType) As Boolean
         Throw New NotImplementedException("issue 10")

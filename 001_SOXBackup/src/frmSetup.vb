@@ -176,14 +176,68 @@ Partial Public Class frmSetup
     End Sub
 
     ''' <summary>
-    ''' Runs the job in the chosen mode, behind the licence check.
+    ''' Runs the job behind the licence check, records how it went (ProcessMessage, as XML beside
+    ''' the job's log) and mails the log when the job asks for it.
     ''' </summary>
     Private Sub Process()
         _attachments = New List(Of String)
         If Not CBool(LicenseValid()) Then
             Return
         End If
-        Throw New NotImplementedException("issue 7")
+        Dim message As New ProcessMessage With {
+            .Id = Guid.NewGuid().ToString(),
+            .JobType = _mySettings.Mode,
+            .version = Tools.BuildNumber,
+            .servername = Environment.MachineName,
+            .jobname = _mySettings.JobName,
+            .orgids = _mySettings.OrgIDs.ToList(),
+            .icheckorgids = _mySettings.CheckOrgIDs.ToList()}
+        If _mySettings.FtpFiles Then
+            message.ftpuser = _mySettings.FtpUser
+            message.ftpurl = _mySettings.FtpServer & ":" & _mySettings.FtpPort & "/" & _mySettings.FtpRemotePath.TrimStart("/"c)
+        End If
+        _myTools.ErrorEvents = False
+        SOXBackup()
+        message.timeend = DateTime.UtcNow
+        message.status = If(_myTools.ErrorEvents OrElse _mySettings.Canceled, My.Resources.STATUS_FAILED, My.Resources.STATUS_SUCCEEDED)
+        Using writer As New IO.StreamWriter(IO.Path.ChangeExtension(_myTools.LogFile, ".xml"))
+            Call New Xml.Serialization.XmlSerializer(GetType(ProcessMessage)).Serialize(writer, message)
+        End Using
+        If _mySettings.MailSendLog Then
+            MailLog(message.status)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Mails the Log tab (this run's log) with the run's attachments, zipped into one file when the
+    ''' job asks for it. The subject's task, date/time and status parts are filled in.
+    ''' </summary>
+    Private Sub MailLog(sStatus As String)
+        Dim sStep As String = String.Format(My.Resources.MSG_MAIL_LOG, _mySettings.MailTo)
+        Dim sSubject As String = _mySettings.MailSubject.Replace(My.Settings.MAIL_SUBJECT_TASK, _mySettings.JobName).Replace(My.Settings.MAIL_SUBJECT_DATETIME, Now.ToString("g")).Replace(My.Settings.MAIL_SUBJECT_STATUS, sStatus).Trim()
+        Dim files As List(Of String) = _attachments.Where(AddressOf IO.File.Exists).ToList()
+        Try
+            If _mySettings.MailZipAttachments AndAlso files.Count > 0 Then
+                Dim sZip As String = _myTools.AppendPath(_mySettings.WorkingFolder, IO.Path.GetFileNameWithoutExtension(My.Settings.COMPRESSION_FILENAME) & "_Logs.zip")
+                IO.File.Delete(sZip)
+                Using zip As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(sZip, IO.Compression.ZipArchiveMode.Create)
+                    For Each sFile As String In files
+                        IO.Compression.ZipFileExtensions.CreateEntryFromFile(zip, sFile, IO.Path.GetFileName(sFile))
+                    Next
+                End Using
+                files = New List(Of String) From {sZip}
+            End If
+            _myTools.SendMail(_mySettings.MailTo, _mySettings.MailFrom, _mySettings.MailServer, _mySettings.MailPort, sSubject, txtLog.Text, _mySettings.SMTPEnableSSL, _mySettings.SMTPAccountName, _mySettings.SMTPClearPassword, files)
+            _myTools.LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+        Catch ex As Exception
+            _myTools.LogIt("    " & ex.Message, EventLogEntryType.Information)
+            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
+        End Try
+    End Sub
+
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        btnCancel.Enabled = False
+        _mySettings.Canceled = True
     End Sub
 
     ''' <summary>
@@ -222,27 +276,82 @@ Partial Public Class frmSetup
     End Sub
 
     Private Sub LogLicense()
-        Throw New NotImplementedException("issue 7")
+        _myTools.LogIt("    " & String.Format(My.Resources.MSG_LICENSE_LOG, _licenseInformation.Licensee, _licenseInformation.FormattedLicenseKey, _licenseInformation.DateExpired), EventLogEntryType.Information)
     End Sub
 
+    ''' <summary>
+    ''' Maps the drive and remembers the mapping, which stays until the program ends.
+    ''' </summary>
     Private Function MapDrive(sDrive As String, sFolder As String) As Boolean
-        Throw New NotImplementedException("issue 7")
+        If Not _myTools.MapDrive(sDrive, sFolder) Then
+            Return False
+        End If
+        _sMappedDrive = sDrive
+        _sMappedFolder = sFolder
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Deletes the file from the job's server, so that no old upload list stands there while new
+    ''' files arrive. A failure is retried with the upload's back-off and then left to the upload,
+    ''' which replaces the file; False only when Cancel is pressed.
+    ''' </summary>
     Private Function RetryDeleteFile(sFileName As String) As Boolean
-        Throw New NotImplementedException("issue 7")
+        Dim nAttempt As Integer = 1
+        While Not _myTools.DeleteRemoteFile(sFileName)
+            If Not _myTools.BinaryExponentialBackoff(nAttempt) Then
+                Exit While
+            End If
+            nAttempt += 1
+        End While
+        Return Not _myTools.CancelButtonPressed()
     End Function
 
+    Private Shared ReadOnly DatedFolder As New Text.RegularExpressions.Regex("^\d{4}_\d{2}_\d{2}$")
+
+    ''' <summary>
+    ''' Keeps the NumberOfArchives newest dated archive folders (yyyy_MM_dd) of the target folder.
+    ''' </summary>
     Private Sub RemoveArchiveDirectories()
-        Throw New NotImplementedException("issue 7")
+        If _mySettings.TargetFolder = String.Empty OrElse Not IO.Directory.Exists(_mySettings.TargetFolder) Then
+            Return
+        End If
+        Dim archives = New IO.DirectoryInfo(_mySettings.TargetFolder).GetDirectories().Where(Function(d) DatedFolder.IsMatch(d.Name)).OrderByDescending(Function(d) d.Name)
+        For Each old As IO.DirectoryInfo In archives.Skip(Math.Max(_mySettings.NumberOfArchives, 1)).ToList()
+            old.Delete(True)
+            _myTools.LogIt("    " & String.Format(My.Resources.MSG_ARCHIVE_REMOVED, old.FullName), EventLogEntryType.Information)
+        Next
     End Sub
 
+    ''' <summary>
+    ''' Deletes the integrity check logs (ORG_DIC_yyyy_MM_dd.log) of the log path that are older
+    ''' than NumberOfDaysToKeepIntegrityCheckLogs days; 0 keeps them all.
+    ''' </summary>
     Private Sub RemoveIntegrityCheckFiles()
-        Throw New NotImplementedException("issue 7")
+        If _mySettings.NumberOfDaysToKeepIntegrityCheckLogs <= 0 OrElse _mySettings.IntegrityLogPath = String.Empty OrElse Not IO.Directory.Exists(_mySettings.IntegrityLogPath) Then
+            Return
+        End If
+        Dim dOldest As Date = _mySettings.TodaysDate.Date.AddDays(-_mySettings.NumberOfDaysToKeepIntegrityCheckLogs)
+        For Each sFile As String In IO.Directory.GetFiles(_mySettings.IntegrityLogPath, "*_DIC_*.log")
+            Dim sDate As String = IO.Path.GetFileNameWithoutExtension(sFile)
+            Dim dLog As Date
+            If Date.TryParseExact(sDate.Substring(sDate.Length - 10), "yyyy_MM_dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dLog) AndAlso dLog < dOldest Then
+                IO.File.Delete(sFile)
+            End If
+        Next
     End Sub
 
+    ''' <summary>
+    ''' Logs each file of the archive folder with its size.
+    ''' </summary>
     Private Sub LogArchiveContents()
-        Throw New NotImplementedException("issue 7")
+        If Not IO.Directory.Exists(_mySettings.ArchiveFolder) Then
+            Return
+        End If
+        _myTools.LogIt(String.Format(My.Resources.MSG_ARCHIVE_CONTENTS, _mySettings.ArchiveFolder), EventLogEntryType.Information)
+        For Each sFile As String In IO.Directory.GetFiles(_mySettings.ArchiveFolder, "*", IO.SearchOption.AllDirectories).OrderBy(Function(f) f)
+            _myTools.LogIt(String.Format("    {0} ({1:N0} bytes)", sFile.Substring(_mySettings.ArchiveFolder.Length).TrimStart(IO.Path.DirectorySeparatorChar), New IO.FileInfo(sFile).Length), EventLogEntryType.Information)
+        Next
     End Sub
 
     Private Delegate Function ResultProvider(Of T)() As T

@@ -4,9 +4,11 @@
 // part of Sage's shared data folder; the registry records where it is (see setup-site.sh).
 using System;
 using System.Collections.Generic;
+using System.Data.SqlClient;
 using System.IO;
 using System.Linq;
 using System.Xml.Linq;
+using LansaTra.DBToolsLib;
 using Microsoft.Win32;
 
 namespace AccpacCOMAPI {
@@ -165,6 +167,31 @@ namespace AccpacCOMAPI {
 
     public void Close() {
       IsOpened = false;
+    }
+
+    private AccpacOrganization Organization(string databaseID) {
+      AccpacOrganization org = _orgs.FirstOrDefault(o => o.DatabaseID.Equals(databaseID, StringComparison.OrdinalIgnoreCase));
+      if (!IsOpened || org == null)
+        throw Errors.Add(String.Format("Database {0} does not exist.", databaseID));
+      return org;
+    }
+
+    private static SqlConnection Connect(AccpacOrganization org) {
+      SqlConnection conn = new SqlConnection(new SqlConnectionStringBuilder {
+        DataSource = org.ServerName, UserID = org.SignonID, Password = org.Password, InitialCatalog = org.DatabaseName }.ConnectionString);
+      conn.Open();
+      return conn;
+    }
+
+    /// <summary>
+    /// Sage 300's Database Dump of one organisation: its database written to the folder as a
+    /// dataset (&lt;folder&gt;/&lt;ID&gt;.DCT and &lt;folder&gt;/&lt;ID&gt;/), the layout Database Load reads.
+    /// </summary>
+    public void DumpDatabase(string databaseID, string folder) {
+      AccpacOrganization org = Organization(databaseID);
+      using (SqlConnection conn = Connect(org))
+        if (!new Database().Dump(conn, "Database Dump", org.DatabaseName, folder, org.DatabaseID, Dataset.DataFormat.CSV))
+          throw Errors.Add(String.Format("Database Dump of {0} to {1} failed.", databaseID, folder));
     }
   }
 

@@ -9,6 +9,7 @@ data=$(mkdir -p "$1" && cd "$1" && pwd)
 port=${2:-14330}
 password=${3:-sa}
 dll="$here/bin/Release/net10.0/SqlServerStandIn.dll"
+if (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; then echo "Port $port is in use already." >&2; exit 1; fi
 dotnet build -nologo -v q -c Release "$here/SqlServerStandIn.csproj" >/dev/null
 echo 'Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Microsoft SQL Server\Instance Names\SQL", "STANDIN", "MSSQL15.STANDIN");' > "$data/register.cs"
 csharp "$data/register.cs"

@@ -103,6 +103,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Database Dump of {0} failed after {1}..
+        '''</summary>
+        Friend ReadOnly Property ERROR_DBDUMP_FAILED() As String
+            Get
+                Return ResourceManager.GetString("ERROR_DBDUMP_FAILED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to Database {0} could not be dumped: the dump folder could not be created..
         '''</summary>
         Friend ReadOnly Property ERROR_DBLOAD_FAILED() As String
@@ -247,6 +256,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to 7-Zip (7z.exe) is not installed; {0} cannot compress or decompress archives..
+        '''</summary>
+        Friend ReadOnly Property ERROR_SEVEN_ZIP_MISSING() As String
+            Get
+                Return ResourceManager.GetString("ERROR_SEVEN_ZIP_MISSING", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to Dumping {0}.
         '''</summary>
         Friend ReadOnly Property FAST_DBDUMP_METER_TITLE() As String
@@ -310,6 +328,24 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Archive {0} holds:.
+        '''</summary>
+        Friend ReadOnly Property MSG_ARCHIVE_CONTENTS() As String
+            Get
+                Return ResourceManager.GetString("MSG_ARCHIVE_CONTENTS", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Old archive {0} removed..
+        '''</summary>
+        Friend ReadOnly Property MSG_ARCHIVE_REMOVED() As String
+            Get
+                Return ResourceManager.GetString("MSG_ARCHIVE_REMOVED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to Copying the shared data folder completed..
         '''</summary>
         Friend ReadOnly Property MSG_BACKUP_SHARED_FOLDER_COMPLETED() As String
@@ -342,6 +378,33 @@ Namespace My.Resources
         Friend ReadOnly Property MSG_CANNOT_MAP_DRIVE() As String
             Get
                 Return ResourceManager.GetString("MSG_CANNOT_MAP_DRIVE", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Compressing {0} into {1}.
+        '''</summary>
+        Friend ReadOnly Property MSG_COMPRESS() As String
+            Get
+                Return ResourceManager.GetString("MSG_COMPRESS", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database Dump of {0} completed in {1}..
+        '''</summary>
+        Friend ReadOnly Property MSG_DBDUMP_COMPLETED() As String
+            Get
+                Return ResourceManager.GetString("MSG_DBDUMP_COMPLETED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database Dump of {0} started..
+        '''</summary>
+        Friend ReadOnly Property MSG_DBDUMP_STARTED() As String
+            Get
+                Return ResourceManager.GetString("MSG_DBDUMP_STARTED", resourceCulture)
             End Get
         End Property
 
@@ -445,6 +508,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Licensee: {0}; licence key: {1}; expiry date: {2:d}.
+        '''</summary>
+        Friend ReadOnly Property MSG_LICENSE_LOG() As String
+            Get
+                Return ResourceManager.GetString("MSG_LICENSE_LOG", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to {0} data integrity errors found..
         '''</summary>
         Friend ReadOnly Property MSG_LOG_INTEGRITY_ERRORS() As String
@@ -459,6 +531,15 @@ Namespace My.Resources
         Friend ReadOnly Property MSG_LOG_INTEGRITY_WARNINGS() As String
             Get
                 Return ResourceManager.GetString("MSG_LOG_INTEGRITY_WARNINGS", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Mailing the log to {0}.
+        '''</summary>
+        Friend ReadOnly Property MSG_MAIL_LOG() As String
+            Get
+                Return ResourceManager.GetString("MSG_MAIL_LOG", resourceCulture)
             End Get
         End Property
 
@@ -508,6 +589,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Backup of MSSQL database {0} to {1}.
+        '''</summary>
+        Friend ReadOnly Property MSG_SQL_BACKUP() As String
+            Get
+                Return ResourceManager.GetString("MSG_SQL_BACKUP", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to {0} started..
         '''</summary>
         Friend ReadOnly Property MSG_STARTED() As String
@@ -549,6 +639,15 @@ Namespace My.Resources
         Friend ReadOnly Property MSG_TOTAL_TIME() As String
             Get
                 Return ResourceManager.GetString("MSG_TOTAL_TIME", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Uploading {0}.
+        '''</summary>
+        Friend ReadOnly Property MSG_UPLOAD() As String
+            Get
+                Return ResourceManager.GetString("MSG_UPLOAD", resourceCulture)
             End Get
         End Property
 
@@ -621,6 +720,24 @@ Namespace My.Resources
         Friend ReadOnly Property STARTED() As String
             Get
                 Return ResourceManager.GetString("STARTED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Failed.
+        '''</summary>
+        Friend ReadOnly Property STATUS_FAILED() As String
+            Get
+                Return ResourceManager.GetString("STATUS_FAILED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Succeeded.
+        '''</summary>
+        Friend ReadOnly Property STATUS_SUCCEEDED() As String
+            Get
+                Return ResourceManager.GetString("STATUS_SUCCEEDED", resourceCulture)
             End Get
         End Property
 
