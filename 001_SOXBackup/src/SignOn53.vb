@@ -327,6 +327,30 @@ Public Class SignOn53
         End Try
     End Function
 
+    ''' <summary>
+    ''' The mirror of DumpCompany: with fast DB tools credentials FastLoadCompany (restore-as
+    ''' included); otherwise Sage 300's own Database Load of the company's dataset into the
+    ''' organisation it is restored as.
+    ''' </summary>
+    Public Function LoadCompany(ByVal myFolderDir As String, ByVal orgID As String, ByVal credentials As Credentials) As Boolean
+        If credentials.ServerName <> String.Empty Then
+            Return FastLoadCompany(myFolderDir, credentials)
+        End If
+        Dim myTimer As Stopwatch = Stopwatch.StartNew()
+        Try
+            _myTools.LogIt(String.Format(My.Resources.MSG_DBLOAD_STARTED, orgID, credentials.OrgIDRestoreAs), EventLogEntryType.Information)
+            Session.LoadDatabase(orgID, credentials.OrgIDRestoreAs, myFolderDir)
+            myTimer.[Stop]()
+            _myTools.LogIt(String.Format(My.Resources.MSG_DBLOAD_COMPLETED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
+            Return True
+        Catch ex As Exception
+            myTimer.[Stop]()
+            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
+            _myTools.LogIt(String.Format(My.Resources.ERROR_SAGE_DBLOAD_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            Return False
+        End Try
+    End Function
+
     Public Function DataIntegrity(ByVal clean As Boolean, ByVal credentials As Credentials, ByVal callback As Func(Of TestEvent, Boolean), ByVal testResults As TestResults) As Boolean
         Throw New NotImplementedException("issue 9")
     End Function

@@ -394,6 +394,72 @@ Public Class Tools
     End Function
 
     ''' <summary>
+    ''' Fetches a file of the job's server; failures are logged, successes too unless
+    ''' bLogErrorsOnly.
+    ''' </summary>
+    Public Function Download(sRemoteFile As String, sLocalFile As String, bLogErrorsOnly As Boolean) As Boolean
+        Dim sStep As String = String.Format(My.Resources.MSG_DOWNLOAD, sRemoteFile)
+        Try
+            Directory.CreateDirectory(Path.GetDirectoryName(sLocalFile))
+            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, "RETR", sRemoteFile, sLocalFile)
+            If Not bLogErrorsOnly Then
+                LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+            End If
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Warning)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Extracts a 7-Zip archive (its first volume; 7-Zip reads the others beside it) into the folder,
+    ''' keeping the archive's folders.
+    ''' </summary>
+    Public Function DecompressArchive(sArchive As String, sFolder As String) As Boolean
+        Dim sStep As String = String.Format(My.Resources.MSG_DECOMPRESS, sArchive, sFolder)
+        If Not SevenZipExists() Then
+            LogIt(String.Format(My.Resources.ERROR_SEVEN_ZIP_MISSING, Application.ProductName), EventLogEntryType.Error)
+            Return False
+        End If
+        LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
+        If RunProgram(Path.Combine(SevenZipPath, "7z.exe"), String.Format("x -y -o""{0}"" ""{1}""", sFolder, sArchive)) <> 0 Then
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
+            Return False
+        End If
+        LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The mirror of BackupSQLDatabase: T-SQL RESTORE DATABASE from the backup of the database in the
+    ''' dump folder.
+    ''' </summary>
+    Public Function RestoreSQLDatabase(sFolder As String, database As MSSQLDatabase) As Boolean
+        Dim sBackupFile As String = If(database.FileDevice <> String.Empty, database.FileDevice, database.FilePath)
+        sBackupFile = Path.Combine(sFolder, If(sBackupFile = String.Empty, database.Database & ".bak", Path.GetFileName(sBackupFile)))
+        Dim sStep As String = String.Format(My.Resources.MSG_SQL_RESTORE, database.Database, sBackupFile)
+        LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
+        Try
+            Using conn As New SqlClient.SqlConnection(BuildConnectionString(database.ServerName, database.UserID, database.ClearPassword, "master"))
+                conn.Open()
+                Dim cmd As New SqlClient.SqlCommand("RESTORE DATABASE [" & database.Database.Replace("]", "]]") & "] FROM DISK = @file WITH REPLACE", conn)
+                cmd.Parameters.AddWithValue("@file", sBackupFile)
+                cmd.CommandTimeout = 0
+                cmd.ExecuteNonQuery()
+            End Using
+            SqlClient.SqlConnection.ClearAllPools()
+            LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Deletes a file of the job's server; True when it is gone, also when it was not there.
     ''' </summary>
     Public Function DeleteRemoteFile(sRemoteFile As String) As Boolean

@@ -365,6 +365,161 @@ Partial Public Class frmSetup
     End Sub
 
     ''' <summary>
+    ''' The mirror of SOXBackup: clear the folders, download and decompress the archive, load the
+    ''' companies, copy the shared data back, restore the SQL databases, then check integrity. Any
+    ''' early Return skips every later step.
+    ''' </summary>
+    Private Sub SOXRestore()
+        Dim OrgIDs() As String
+        Dim session As SignOn53 = Nothing
+        Dim dbLoaded As New Dictionary(Of String, Boolean)
+        Dim sVolume As String = _myTools.AppendPath(_mySettings.DownloadFolder, My.Settings.COMPRESSION_FILENAME & ".001")
+
+        Dim elapsedTime As New Stopwatch
+        elapsedTime.Start()
+
+        Try
+            If Not _myTools.ClearFolder(_mySettings.WorkingFolder, False) Then
+                Return
+            End If
+
+            If (_mySettings.JobName.Length > 0) Then
+                _myTools.LogIt(lblTaskName.Text & ": " & _mySettings.JobName, EventLogEntryType.Information)
+                _myTools.LogIt(String.Empty, EventLogEntryType.Information)
+            End If
+
+            _myTools.LogIt($"{_mySettings.ProductName} {Tools.BuildNumber}", EventLogEntryType.Information)
+            LogLicense()
+            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.STARTED, Environment.MachineName), EventLogEntryType.Information)
+            _myTools.LogIt("    " & $"Restoring from archive folder {_mySettings.ArchiveFolder}", EventLogEntryType.Information)
+
+            ' Download the upload list, then every file it names, with the upload's back-off.
+            If _mySettings.FtpFiles Then
+                If Not _myTools.ClearFolder(_mySettings.DownloadFolder, True) Then
+                    Return
+                End If
+                Dim sList As String = _myTools.AppendPath(_mySettings.DownloadFolder, My.Settings.UPLOAD_FILENAME)
+                Dim filesNotDownloaded As New List(Of String)
+                Dim files As New List(Of String) From {My.Settings.UPLOAD_FILENAME}
+                Dim i As Integer = 0
+                While i < files.Count
+                    Dim delay As Integer = 1
+                    While Not _myTools.Download(files(i), _myTools.AppendPath(_mySettings.DownloadFolder, files(i)), False)
+                        If _myTools.CancelButtonPressed() OrElse Not _myTools.BinaryExponentialBackoff(delay) Then
+                            filesNotDownloaded.Add(files(i))
+                            Exit While
+                        End If
+                        delay += 1
+                    End While
+                    If i = 0 AndAlso File.Exists(sList) Then
+                        files.AddRange(File.ReadAllLines(sList).Where(Function(f) f.Trim() <> String.Empty))
+                    End If
+                    If _myTools.CancelButtonPressed() Then
+                        Return
+                    End If
+                    i += 1
+                End While
+                If filesNotDownloaded.Count > 0 OrElse Not File.Exists(sVolume) Then
+                    _myTools.LogIt(My.Resources.ERROR_RESTORE_NOTHING_DOWNLOADED, EventLogEntryType.Error)
+                    For Each sFile As String In filesNotDownloaded
+                        _myTools.LogIt("    " & sFile, EventLogEntryType.Error)
+                    Next
+                    _myTools.LogIt(My.Resources.MSG_PROCESS_TERMINATED, EventLogEntryType.Information)
+                    Return
+                End If
+                If Not _mySettings.FtpLeaveFiles Then
+                    For Each sFile As String In files
+                        _myTools.DeleteRemoteFile(sFile)
+                    Next
+                End If
+            End If
+
+            ' A downloaded archive replaces the dump folder; without one the dump folder is restored
+            ' as it stands.
+            If File.Exists(sVolume) Then
+                If Not _myTools.ClearFolder(_mySettings.DumpFolder, True) OrElse Not _myTools.DecompressArchive(sVolume, _mySettings.ArchiveFolder) Then
+                    Return
+                End If
+            End If
+
+            OrgIDs = _mySettings.OrgIDs
+            Dim delaySignOn As Integer = 1
+            While session Is Nothing
+                session = SignOnToAccpac(_mySettings.AccpacUser, _mySettings.AccpacClearPassword, _mySettings.AccpacLoginDB, _mySettings.AccpacVersion)
+                If session Is Nothing Then
+                    If Not _myTools.BinaryExponentialBackoff(delaySignOn) Then
+                        Exit While
+                    End If
+                    delaySignOn += 1
+                End If
+            End While
+            If session Is Nothing Then
+                _myTools.LogIt(String.Format(My.Resources.ERROR_ACCPAC_SIGNON_FAILED, _mySettings.AccpacLoginDB), EventLogEntryType.Error)
+            Else
+                For i As Integer = 0 To OrgIDs.Length - 1
+                    dbLoaded.Add(OrgIDs(i), False)
+                Next
+                For i As Integer = 0 To OrgIDs.Length - 1
+                    If session.LoadCompany(_mySettings.DumpFolder, OrgIDs(i), GetFastDbLoadCredentials(OrgIDs(i))) Then
+                        dbLoaded(OrgIDs(i)) = True
+                    End If
+                    If _myTools.CancelButtonPressed() Then
+                        Return
+                    End If
+                Next
+                session.SignMeOff()
+            End If
+
+            ' Copy the shared data back; Sage's organisations table (ORGS.*) only when asked.
+            If _mySettings.BackupSharedFolder Then
+                _myTools.LogIt(My.Resources.MSG_RESTORE_SHARED_FOLDER_STARTED, EventLogEntryType.Information)
+                Dim sShared As String = _myTools.AppendPath(_mySettings.DumpFolder, My.Settings.SHARED_FOLDER)
+                Dim AccpacDataPath As String = _myTools.SharedDataPath()
+                For Each sFile As String In Directory.GetFiles(sShared)
+                    If _mySettings.RestoreOrgsTable <> 0 OrElse Not Path.GetFileNameWithoutExtension(sFile).Equals("ORGS", StringComparison.OrdinalIgnoreCase) Then
+                        File.Copy(sFile, _myTools.AppendPath(AccpacDataPath, Path.GetFileName(sFile)), True)
+                    End If
+                Next
+                For Each sFolder As String In _mySettings.SharedFolders
+                    If Directory.Exists(_myTools.AppendPath(sShared, sFolder)) Then
+                        _myTools.CopyFiles(_myTools.AppendPath(sShared, sFolder), _myTools.AppendPath(AccpacDataPath, sFolder), True, True)
+                    End If
+                Next
+                _myTools.LogIt(My.Resources.MSG_RESTORE_SHARED_FOLDER_COMPLETED, EventLogEntryType.Information)
+            End If
+
+            For Each MSSDB As MSSQLDatabase In _mySettings.MSSQLDatabaseSettings
+                _myTools.RestoreSQLDatabase(_mySettings.DumpFolder, MSSDB)
+            Next
+
+            If _mySettings.FtpFiles AndAlso Not _mySettings.KeepDownloadFiles Then
+                _myTools.ClearFolder(_mySettings.DownloadFolder, True)
+            End If
+
+            CheckDataIntegrity(dbLoaded)
+            RemoveArchiveDirectories()
+            RemoveIntegrityCheckFiles()
+            LogArchiveContents()
+
+            elapsedTime.Stop()
+            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.COMPLETED, Environment.MachineName) & " " & String.Format(My.Resources.MSG_TOTAL_TIME, _myTools.ElapsedTime(elapsedTime)), EventLogEntryType.Information)
+
+        Catch ex As Exception
+            elapsedTime.Stop()
+            _myTools.LogIt(ex.Message & " " & String.Format(My.Resources.MSG_TOTAL_TIME, _myTools.ElapsedTime(elapsedTime)), EventLogEntryType.Error)
+
+        Finally
+            If _meter IsNot Nothing Then
+                _meter.Close()
+                _meter = Nothing
+            End If
+            If session IsNot Nothing Then
+                session.SignMeOff()
+            End If
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A line counts as an error when it starts with "E:" after trimming, and as a warning when it
     ''' starts with "W:". A file that cannot be opened or read logs nothing, because the exception
     ''' is swallowed.

@@ -197,7 +197,11 @@ Partial Public Class frmSetup
             message.ftpurl = _mySettings.FtpServer & ":" & _mySettings.FtpPort & "/" & _mySettings.FtpRemotePath.TrimStart("/"c)
         End If
         _myTools.ErrorEvents = False
-        SOXBackup()
+        If _mySettings.Mode.ToUpper() = My.Settings.MODE_RESTORE.ToUpper() Then
+            SOXRestore()
+        Else
+            SOXBackup()
+        End If
         message.timeend = DateTime.UtcNow
         message.status = If(_myTools.ErrorEvents OrElse _mySettings.Canceled, My.Resources.STATUS_FAILED, My.Resources.STATUS_SUCCEEDED)
         Using writer As New IO.StreamWriter(IO.Path.ChangeExtension(_myTools.LogFile, ".xml"))

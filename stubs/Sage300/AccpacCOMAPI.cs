@@ -193,6 +193,25 @@ namespace AccpacCOMAPI {
         if (!new Database().Dump(conn, "Database Dump", org.DatabaseName, folder, org.DatabaseID, Dataset.DataFormat.CSV))
           throw Errors.Add(String.Format("Database Dump of {0} to {1} failed.", databaseID, folder));
     }
+
+    /// <summary>
+    /// Sage 300's Database Load: the dataset of databaseID in the folder is loaded into the database
+    /// of targetID. A company dataset (it holds CSCOM) is not loaded into a system database, nor a
+    /// system dataset (CSSEC) into a company.
+    /// </summary>
+    public void LoadDatabase(string databaseID, string targetID, string folder) {
+      AccpacOrganization target = Organization(targetID);
+      Dataset dataset = new Dataset(folder, databaseID);
+      if (!File.Exists(dataset.DictionaryPath))
+        throw Errors.Add(String.Format("Dataset {0} does not exist in {1}.", databaseID, folder));
+      if (dataset.getTable("CSCOM") != null && target.Type == tagOrganizationTypeEnum.TYPE_SYSTEM)
+        throw Errors.Add(String.Format("{0} is a system database. A company dataset cannot be loaded into it.", targetID));
+      if (dataset.getTable("CSCOM") == null && dataset.getTable("CSSEC") != null && target.Type == tagOrganizationTypeEnum.TYPE_COMPANY)
+        throw Errors.Add(String.Format("{0} is a company database. A system dataset cannot be loaded into it.", targetID));
+      using (SqlConnection conn = Connect(target))
+        if (!new Database().Load(conn, "Database Load", target.DatabaseName, folder, databaseID, targetID, 0))
+          throw Errors.Add(String.Format("Database Load of {0} into {1} failed.", databaseID, targetID));
+    }
   }
 
 }

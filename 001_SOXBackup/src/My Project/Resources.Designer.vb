@@ -220,11 +220,29 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Nothing was downloaded to restore..
+        '''</summary>
+        Friend ReadOnly Property ERROR_RESTORE_NOTHING_DOWNLOADED() As String
+            Get
+                Return ResourceManager.GetString("ERROR_RESTORE_NOTHING_DOWNLOADED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to There is nothing to upload..
         '''</summary>
         Friend ReadOnly Property ERROR_RESTORE_NOTHING_UPLOAD() As String
             Get
                 Return ResourceManager.GetString("ERROR_RESTORE_NOTHING_UPLOAD", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database Load of {0} failed after {1}..
+        '''</summary>
+        Friend ReadOnly Property ERROR_SAGE_DBLOAD_FAILED() As String
+            Get
+                Return ResourceManager.GetString("ERROR_SAGE_DBLOAD_FAILED", resourceCulture)
             End Get
         End Property
 
@@ -409,6 +427,33 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Database Load of {0} completed in {1}..
+        '''</summary>
+        Friend ReadOnly Property MSG_DBLOAD_COMPLETED() As String
+            Get
+                Return ResourceManager.GetString("MSG_DBLOAD_COMPLETED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database Load of {0} as {1} started..
+        '''</summary>
+        Friend ReadOnly Property MSG_DBLOAD_STARTED() As String
+            Get
+                Return ResourceManager.GetString("MSG_DBLOAD_STARTED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Decompressing {0} into {1}.
+        '''</summary>
+        Friend ReadOnly Property MSG_DECOMPRESS() As String
+            Get
+                Return ResourceManager.GetString("MSG_DECOMPRESS", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to Decompress the archive {0}?.
         '''</summary>
         Friend ReadOnly Property MSG_DECOMPRESS_ARCHIVE() As String
@@ -432,6 +477,15 @@ Namespace My.Resources
         Friend ReadOnly Property MSG_DIC_STARTED() As String
             Get
                 Return ResourceManager.GetString("MSG_DIC_STARTED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Downloading {0}.
+        '''</summary>
+        Friend ReadOnly Property MSG_DOWNLOAD() As String
+            Get
+                Return ResourceManager.GetString("MSG_DOWNLOAD", resourceCulture)
             End Get
         End Property
 
@@ -580,6 +634,24 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to Restoring the shared data folder completed..
+        '''</summary>
+        Friend ReadOnly Property MSG_RESTORE_SHARED_FOLDER_COMPLETED() As String
+            Get
+                Return ResourceManager.GetString("MSG_RESTORE_SHARED_FOLDER_COMPLETED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Restoring the shared data folder started..
+        '''</summary>
+        Friend ReadOnly Property MSG_RESTORE_SHARED_FOLDER_STARTED() As String
+            Get
+                Return ResourceManager.GetString("MSG_RESTORE_SHARED_FOLDER_STARTED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to See the Log tab for details..
         '''</summary>
         Friend ReadOnly Property MSG_SEE_LOG_TAB() As String
@@ -594,6 +666,15 @@ Namespace My.Resources
         Friend ReadOnly Property MSG_SQL_BACKUP() As String
             Get
                 Return ResourceManager.GetString("MSG_SQL_BACKUP", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Restore of MSSQL database {0} from {1}.
+        '''</summary>
+        Friend ReadOnly Property MSG_SQL_RESTORE() As String
+            Get
+                Return ResourceManager.GetString("MSG_SQL_RESTORE", resourceCulture)
             End Get
         End Property
 
