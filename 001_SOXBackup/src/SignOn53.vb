@@ -351,8 +351,17 @@ Public Class SignOn53
         End Try
     End Function
 
+    ''' <summary>
+    ''' The data integrity checks on the signed-on company's database: through its fast check
+    ''' credentials when saved, else through the connection Sage 300's Database Setup gives the
+    ''' organisation. The check file holds "E:" lines for errors and "W:" lines for warnings.
+    ''' </summary>
     Public Function DataIntegrity(ByVal clean As Boolean, ByVal credentials As Credentials, ByVal callback As Func(Of TestEvent, Boolean), ByVal testResults As TestResults) As Boolean
-        Throw New NotImplementedException("issue 9")
+        If credentials.ServerName <> String.Empty Then
+            Return _myTools.FastDataIntegrity(clean, credentials, callback, testResults)
+        End If
+        Dim myOrg As AccpacCOMAPI.AccpacOrganization = GetOrg(Session.CompanyID)
+        Return _myTools.DataIntegrity(_myTools.BuildConnectionString(myOrg.ServerName, myOrg.SignonID, myOrg.Password, myOrg.DatabaseName), myOrg.DatabaseID, clean, callback, testResults)
     End Function
 
 #End Region        'Construction and Destruction 

@@ -583,8 +583,27 @@ Public Class Tools
         Throw New NotImplementedException("issue 10")
     End Function
 
+    ''' <summary>
+    ''' The fast data integrity check: the checks run straight on the company's database with its
+    ''' fast check credentials. What they find goes to IntegrityCheckFilePath; False when they could
+    ''' not run.
+    ''' </summary>
     Public Function FastDataIntegrity(bClean As Boolean, credentials As Credentials, callback As Func(Of LansaTra.DBTestLib.TestEvent, Boolean), testResults As LansaTra.DBTestLib.TestResults) As Boolean
-        Throw New NotImplementedException("issue 9")
+        Return DataIntegrity(BuildConnectionString(credentials.ServerName, credentials.UserID, credentials.ClearPassword, credentials.Database), credentials.OrgID, bClean, callback, testResults)
+    End Function
+
+    Public Function DataIntegrity(sConnectionString As String, sOrgId As String, bClean As Boolean, callback As Func(Of LansaTra.DBTestLib.TestEvent, Boolean), testResults As LansaTra.DBTestLib.TestResults) As Boolean
+        Try
+            Using conn As New SqlClient.SqlConnection(sConnectionString)
+                conn.Open()
+                Return LansaTra.DBTestLib.TestRunner.Run(conn, bClean, IntegrityCheckFilePath(sOrgId), callback, testResults)
+            End Using
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+            Return False
+        Finally
+            SqlClient.SqlConnection.ClearAllPools()
+        End Try
     End Function
 
 #End Region

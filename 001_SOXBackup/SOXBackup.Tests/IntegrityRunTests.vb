@@ -1,0 +1,50 @@
+Imports SOXBackup.Tests.BackupRunTests
+
+''' <summary>
+''' The data integrity check after a run, by both paths that LoginToAccpacToCheckIntegrity picks,
+''' begun behind the licence check as a test may.
+''' </summary>
+Public Class IntegrityRunTests
+
+    ''' <summary>
+    ''' Runs a backup of no company that checks SAMINC, whose fast check credentials name a database
+    ''' with one document of a vendor that does not exist.
+    ''' </summary>
+    Private Shared Sub CheckPlantedFault(bLoginToAccpac As Boolean)
+        Dim sCompany As String = NewDatabase("CHECK",
+            "CREATE TABLE CSAPP (SELECTOR char(2) NOT NULL, PGMVER char(3) NOT NULL, PRIMARY KEY (SELECTOR))",
+            "CREATE TABLE APVEN (VENDORID char(12) NOT NULL, PRIMARY KEY (VENDORID))",
+            "CREATE TABLE APOBL (IDVEND char(12) NOT NULL, IDINVC char(22) NOT NULL, PRIMARY KEY (IDVEND, IDINVC))",
+            "INSERT INTO CSAPP VALUES ('AP', '67A')", "INSERT INTO APOBL VALUES ('9999', 'IN-1')")
+        Dim settings As New SOXBackupSettings With {
+            .WorkingFolder = NewFolder("work"), .TargetFolder = String.Empty, .AccpacDatabases = String.Empty,
+            .IntegrityCheck = True, .IntegrityCompany = "SAMINC", .IntegrityLogPath = NewFolder("checks"),
+            .FastDBCheckSettings = New List(Of Credentials) From {FastCredentials("SAMINC", sCompany)}}
+        Dim sLog As String = "SAMINC_DIC_" & settings.TodaysDate.ToString("yyyy_MM_dd") & ".log"
+
+        Global.SOXBackup.My.MySettings.Default("LoginToAccpacToCheckIntegrity") = bLoginToAccpac
+        Try
+            Using form As frmSetup = RunJob(settings, "SOXBackup")
+                Assert.Contains("1 data integrity errors found.", form.txtLog.Text)
+                Assert.Equal(bLoginToAccpac, form.txtLog.Text.Contains("Signed on to Sage 300."))
+                Assert.Contains("E: Vendor Number [9999], Document Number [IN-1]: Vendor '9999' does not exist.", File.ReadAllLines(Path.Combine(settings.WorkingFolder, sLog)))
+                Assert.True(File.Exists(Path.Combine(settings.IntegrityLogPath, sLog)))
+                Dim attachments = CType(GetType(frmSetup).GetField("_attachments", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), List(Of String))
+                Assert.Equal({Path.Combine(settings.IntegrityLogPath, sLog)}, attachments)
+            End Using
+        Finally
+            Global.SOXBackup.My.MySettings.Default("LoginToAccpacToCheckIntegrity") = True
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SignedOnToTheCompanyTheCheckFindsThePlantedFault()
+        CheckPlantedFault(True)
+    End Sub
+
+    <Fact>
+    Public Sub TheFastCheckFindsThePlantedFault()
+        CheckPlantedFault(False)
+    End Sub
+
+End Class
