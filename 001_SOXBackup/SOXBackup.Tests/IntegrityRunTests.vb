@@ -26,7 +26,8 @@ Public Class IntegrityRunTests
         Try
             Using form As frmSetup = RunJob(settings, "SOXBackup")
                 Assert.Contains("1 data integrity errors found.", form.txtLog.Text)
-                Assert.Equal(bLoginToAccpac, form.txtLog.Text.Contains("Signed on to Sage 300."))
+                ' The run signs on once, and once more for the check when it signs on to the company.
+                Assert.Equal(If(bLoginToAccpac, 2, 1), Text.RegularExpressions.Regex.Matches(form.txtLog.Text, "Signed on to Sage 300\.").Count)
                 Assert.Contains("E: Vendor Number [9999], Document Number [IN-1]: Vendor '9999' does not exist.", File.ReadAllLines(Path.Combine(settings.WorkingFolder, sLog)))
                 Assert.True(File.Exists(Path.Combine(settings.IntegrityLogPath, sLog)))
                 Dim attachments = CType(GetType(frmSetup).GetField("_attachments", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), List(Of String))
