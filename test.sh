@@ -24,6 +24,14 @@ export PATH="$root/stubs/bin:$PATH" NET_USE_FILE="$root/.tools/net-use" XDG_OPEN
 export SOX_FTP_PORT=${SOX_FTP_PORT:-2121} SOX_FTP_ROOT="$root/.tools/ftp"
 rm -rf "$SOX_FTP_ROOT" && mkdir -p "$SOX_FTP_ROOT"
 /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p "$SOX_FTP_PORT" -w -d "$SOX_FTP_ROOT" -u sox -P sox-ftp > "$root/.tools/ftp.log" 2>&1 &
+# A real SMTP server (Debian's aiosmtpd) keeping what it receives in a mailbox, and OpenSSH's sshd
+# for SFTP with a user of its own.
+export SOX_SMTP_PORT=${SOX_SMTP_PORT:-2525} SOX_MAILBOX="$root/.tools/mail" SOX_SFTP_PORT=${SOX_SFTP_PORT:-2222}
+/usr/bin/python3 -m aiosmtpd -n -l "127.0.0.1:$SOX_SMTP_PORT" -c aiosmtpd.handlers.Mailbox "$SOX_MAILBOX" > "$root/.tools/smtp.log" 2>&1 &
+id soxsftp >/dev/null 2>&1 || useradd -m soxsftp
+echo 'soxsftp:sox-sftp' | chpasswd
+ssh-keygen -A >/dev/null && mkdir -p /run/sshd
+/usr/sbin/sshd -D -p "$SOX_SFTP_PORT" -o ListenAddress=127.0.0.1 -o PasswordAuthentication=yes -o PidFile="$root/.tools/sshd.pid" > "$root/.tools/sshd.log" 2>&1 &
 
 passed=0; failed=0
 run() {

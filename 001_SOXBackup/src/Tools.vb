@@ -575,12 +575,53 @@ Public Class Tools
         End Try
     End Sub
 
-    Public Function List(sServer As String, nProtocol As Integer, sUser As String, sPassword As String, sPort As String, bEnableSsl As Boolean, sRemotePath As String, bLog As Boolean, errorLevel As EventLogEntryType) As Boolean
-        Throw New NotImplementedException("issue 10")
+    ''' <summary>
+    ''' Connects to the FTP (FTPS with SSL) or SFTP server and lists the remote folder, as the FTP
+    ''' tab's test does; the files are logged when bLogFiles, a failure at errorLevel.
+    ''' </summary>
+    Public Function List(sServer As String, nProtocol As Integer, sUser As String, sPassword As String, sPort As String, bEnableSsl As Boolean, sRemotePath As String, bLogFiles As Boolean, errorLevel As EventLogEntryType) As Boolean
+        Try
+            If File.Exists(FtpLogFile) Then
+                File.Delete(FtpLogFile)
+            End If
+            For Each sName As String In Transfer(sServer, nProtocol, sUser, sPassword, sPort, bEnableSsl, sRemotePath, "LIST", String.Empty, Nothing)
+                If bLogFiles Then
+                    LogIt("    " & sName, EventLogEntryType.Information)
+                End If
+            Next
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, errorLevel)
+            Return False
+        End Try
     End Function
 
+    ''' <summary>
+    ''' Sends the e-mail tab's test message. When sending with SSL fails and without it succeeds,
+    ''' the server does not really support SSL: True, with bSslNotSupported set.
+    ''' </summary>
     Public Function SendTestMail(sTo As String, sFrom As String, sServer As String, sPort As String, sProduct As String, sBody As String, bEnableSsl As Boolean, sAccount As String, sPassword As String, ByRef bSslNotSupported As Boolean) As Boolean
-        Throw New NotImplementedException("issue 10")
+        Dim sSubject As String = String.Format(My.Resources.TEST_EMAIL_SUBJECT, sProduct)
+        bSslNotSupported = False
+        If File.Exists(EmailLogFile) Then
+            File.Delete(EmailLogFile)
+        End If
+        Try
+            SendMail(sTo, sFrom, sServer, CInt(sPort), sSubject, sBody, bEnableSsl, sAccount, sPassword, New String() {})
+            Return True
+        Catch ex As Exception
+            LogIt("    " & ex.Message, EventLogEntryType.Information)
+        End Try
+        If bEnableSsl Then
+            Try
+                SendMail(sTo, sFrom, sServer, CInt(sPort), sSubject, sBody, False, sAccount, sPassword, New String() {})
+                bSslNotSupported = True
+                Return True
+            Catch ex As Exception
+                LogIt("    " & ex.Message, EventLogEntryType.Information)
+            End Try
+        End If
+        Return False
     End Function
 
     ''' <summary>

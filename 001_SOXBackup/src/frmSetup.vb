@@ -581,4 +581,29 @@ Partial Public Class frmSetup
             box.Text = CStr(box.Tag)
         End If
     End Sub
+    ''' <summary>
+    ''' The port follows the protocol's default port (FTP 21, SFTP 22); SSL applies to FTP only.
+    ''' </summary>
+    Private Sub cboFtpProtocol_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboFtpProtocol.SelectedIndexChanged
+        Dim bSftp As Boolean = cboFtpProtocol.SelectedIndex = SOXBackupSettings.PROTOCOL_SFTP
+        txtFtpPort.Text = If(bSftp, "22", "21")
+        chkFtpEnableSSL.Enabled = Not bSftp
+        If bSftp Then
+            chkFtpEnableSSL.Checked = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Fills the e-mail tab with the program's default mail settings.
+    ''' </summary>
+    Private Sub btnDefaultEmail_Click(sender As Object, e As EventArgs) Handles btnDefaultEmail.Click
+        txtMailFrom.Text = My.Settings.DEFAULT_MAIL_FROM
+        txtMailTo.Text = My.Settings.DEFAULT_MAIL_TO
+        txtSmtpServer.Text = My.Settings.DEFAULT_SMTP_SERVER
+        txtSmtpPort.Text = CStr(My.Settings.DEFAULT_SMTP_PORT)
+        chkSmtpEnableSSL.Checked = My.Settings.DEFAULT_SMTP_ENABLE_SSL
+        txtSMTPAccountName.Text = My.Settings.DEFAULT_SMTP_ACCOUNT_NAME
+        txtSMTPPassword.Text = New TripleDES().Decrypt(_mySettings.StrToPassword(My.Settings.DEFAULT_SMTP_ENCODED_PASSWORD))
+        txtMailSubject.Text = _mySettings.DefaultMailSubject
+    End Sub
 End Class

@@ -832,6 +832,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to {0} test message.
+        '''</summary>
+        Friend ReadOnly Property TEST_EMAIL_SUBJECT() As String
+            Get
+                Return ResourceManager.GetString("TEST_EMAIL_SUBJECT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to {0} License Information.
         '''</summary>
         Friend ReadOnly Property TITLE_LICENSE_FORM() As String
