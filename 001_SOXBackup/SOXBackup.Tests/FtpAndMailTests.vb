@@ -32,6 +32,7 @@ Public Class FtpAndMailTests
             Assert.Contains("succeeded", answers.Messages(1))
             Assert.Contains("communication protocol log", answers.Messages(2))
             Assert.Contains("Failed:", File.ReadAllText(Tools.FtpLogFile))
+            Assert.Contains(Tools.FtpLogFile, File.ReadAllText(Environment.GetEnvironmentVariable("XDG_OPEN_LOG")))
         End Using
     End Sub
 

@@ -119,7 +119,7 @@ Public Class License
     End Sub
 
     Private Sub btnPurchase_Click(sender As Object, e As EventArgs) Handles btnPurchase.Click
-        System.Diagnostics.Process.Start(My.Settings.URLPurchase)
+        Tools.OpenDocument(My.Settings.URLPurchase)
     End Sub
 
     Private Sub License_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -154,11 +154,11 @@ Public Class License
     End Sub
 
     Private Sub linkLatestFeatures_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkLatestFeatures.LinkClicked
-        System.Diagnostics.Process.Start(_url)
+        Tools.OpenDocument(_url)
     End Sub
 
     Private Sub linkCompany_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkCompany.LinkClicked
-        System.Diagnostics.Process.Start(My.Settings.URLLansaTra)
+        Tools.OpenDocument(My.Settings.URLLansaTra)
     End Sub
 
 End Class

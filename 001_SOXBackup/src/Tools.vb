@@ -268,6 +268,18 @@ Public Class Tools
         Return Path.Combine(SOXBackupSettings.ApplicationLogFolder, sOrgId & "_DIC.log")
     End Function
 
+    ''' <summary>
+    ''' Opens an address or document with the desktop's program for it: the shell does it on
+    ''' Windows, xdg-open elsewhere (Mono's shell execution no longer hands addresses on).
+    ''' </summary>
+    Public Shared Sub OpenDocument(sDocument As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start(New ProcessStartInfo("xdg-open", """" & sDocument & """") With {.UseShellExecute = False})
+        Else
+            Process.Start(sDocument)
+        End If
+    End Sub
+
     Public Shared ReadOnly Property FtpLogFile As String
         Get
             Return Path.Combine(SOXBackupSettings.ApplicationLogFolder, "Ftp.log")

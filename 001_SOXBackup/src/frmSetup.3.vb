@@ -329,7 +329,7 @@ Partial Public Class frmSetup
                     ' log.
                     If MsgBox(sMessage, MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, _mySettings.ProductName) = MsgBoxResult.Yes Then
                         'Display log
-                        System.Diagnostics.Process.Start(Tools.FtpLogFile)
+                        Tools.OpenDocument(Tools.FtpLogFile)
                     End If
                 End If
 
@@ -425,7 +425,7 @@ Partial Public Class frmSetup
                     sMessage &= ControlChars.NewLine & ControlChars.NewLine & "There is also a communication protocol log that provides technical details of the failure. Do you want to see this log now?"
                     If MsgBox(sMessage, MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, _mySettings.ProductName) = MsgBoxResult.Yes Then
                         'Display log
-                        System.Diagnostics.Process.Start(Tools.EmailLogFile)
+                        Tools.OpenDocument(Tools.EmailLogFile)
                     End If
                 End If
             End If
@@ -720,7 +720,7 @@ Partial Public Class frmSetup
 
         'Run the default web browser to display the web page
         Try
-            System.Diagnostics.Process.Start(My.Settings.URLLansaTra)
+            Tools.OpenDocument(My.Settings.URLLansaTra)
 
         Catch ex As System.ComponentModel.Win32Exception
             'Error returned when unable to start the browser window

@@ -606,4 +606,86 @@ Partial Public Class frmSetup
         txtSMTPPassword.Text = New TripleDES().Decrypt(_mySettings.StrToPassword(My.Settings.DEFAULT_SMTP_ENCODED_PASSWORD))
         txtMailSubject.Text = _mySettings.DefaultMailSubject
     End Sub
+    ''' <summary>
+    ''' When the daily scheduled task runs the job.
+    ''' </summary>
+    Private Shared ReadOnly ScheduledTaskTime As TimeSpan = New TimeSpan(1, 0, 0)
+
+    ''' <summary>
+    ''' Registers a daily task, named after the job, that runs this program on the settings file;
+    ''' the settings are saved first when they changed.
+    ''' </summary>
+    Private Sub btnCreateScheduledTask_Click(sender As Object, e As EventArgs) Handles btnCreateScheduledTask.Click
+        If Not GetSettings() Then
+            Return
+        End If
+        If _mySettings.Changed OrElse Not IO.File.Exists(txtSettingsFile.Text) Then
+            btnSave_Click(sender, e)
+            If _mySettings.Changed OrElse Not IO.File.Exists(txtSettingsFile.Text) Then
+                Return
+            End If
+        End If
+        Dim sTaskName As String = If(_mySettings.JobName <> String.Empty, _mySettings.JobName, _mySettings.ProductName)
+        Dim startAt As Date = Date.Today.Add(ScheduledTaskTime)
+        Try
+            Using service As New Microsoft.Win32.TaskScheduler.TaskService()
+                Dim definition As Microsoft.Win32.TaskScheduler.TaskDefinition = service.NewTask()
+                definition.RegistrationInfo.Description = _mySettings.ProductName & ": " & sTaskName
+                definition.Triggers.Add(New Microsoft.Win32.TaskScheduler.DailyTrigger With {.StartBoundary = startAt, .DaysInterval = 1})
+                definition.Actions.Add(New Microsoft.Win32.TaskScheduler.ExecAction(Application.ExecutablePath, """" & txtSettingsFile.Text & """", IO.Path.GetDirectoryName(Application.ExecutablePath)))
+                service.RootFolder.RegisterTaskDefinition(sTaskName, definition)
+            End Using
+            Dim sMessage As String = String.Format(My.Resources.MSG_TASK_CREATED, sTaskName, Application.ExecutablePath, txtSettingsFile.Text, startAt)
+            _myTools.LogIt(sMessage, EventLogEntryType.Information)
+            MsgBox(sMessage, MsgBoxStyle.Information, _mySettings.ProductName)
+        Catch ex As Exception
+            _myTools.LogIt(ex.Message, EventLogEntryType.Information)
+            MsgBox(String.Format(My.Resources.MSG_FAILED, btnCreateScheduledTask.Text.Replace("&", "")) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
+        End Try
+    End Sub
+
+    Private Sub btnStartTaskScheduler_Click(sender As Object, e As EventArgs) Handles btnStartTaskScheduler.Click
+        OpenDocument("taskschd.msc", btnStartTaskScheduler.Text.Replace("&", ""))
+    End Sub
+
+    Private Sub UserGuideToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserGuideToolStripMenuItem.Click
+        OpenDocument(My.Settings.URLUserGuide, UserGuideToolStripMenuItem.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Opens an address or document with the desktop's program for it.
+    ''' </summary>
+    Private Sub OpenDocument(sDocument As String, sCaption As String)
+        Try
+            Tools.OpenDocument(sDocument)
+        Catch ex As Exception
+            MsgBox(String.Format(My.Resources.MSG_CANNOT_LAUNCH_WEB_PAGE, sCaption) & " " & ex.Message, MsgBoxStyle.Critical, Me.Text)
+        End Try
+    End Sub
+
+    Private Sub btnMapDriveTest_Click(sender As Object, e As EventArgs) Handles btnMapDriveTest.Click
+        Dim sStep As String = String.Format(My.Resources.MSG_MAP_DRIVE, DriveList.Text, txtAccpacSharedFolderPath.Text)
+        _myTools.LogClear()
+        _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
+        If _myTools.UnMapDrive(DriveList.Text) AndAlso MapDrive(DriveList.Text, txtAccpacSharedFolderPath.Text) Then
+            _myTools.LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
+            MsgBox(String.Format(My.Resources.MSG_SUCCEEDED, sStep), MsgBoxStyle.Information, _mySettings.ProductName)
+        Else
+            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Information)
+            MsgBox(String.Format(My.Resources.MSG_FAILED, sStep) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
+        End If
+    End Sub
+
+    Private Sub btnBrowseNetworkFolder_Click(sender As Object, e As EventArgs) Handles btnBrowseNetworkFolder.Click
+        Dim sLabel As String = lblSharedFolder.Text
+        Dim sFolder As String = txtAccpacSharedFolderPath.Text
+        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sLabel, sFolder)
+        If sValue <> String.Empty Then
+            txtAccpacSharedFolderPath.Text = sValue
+        End If
+    End Sub
+
+    Private Sub LicenseInformationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LicenseInformationToolStripMenuItem.Click
+        ShowLicense()
+    End Sub
 End Class

@@ -706,6 +706,15 @@ Namespace My.Resources
         End Property
 
         '''<summary>
+        '''  Looks up a localized string similar to The scheduled task {0} runs {1} with {2} every day at {3:t}..
+        '''</summary>
+        Friend ReadOnly Property MSG_TASK_CREATED() As String
+            Get
+                Return ResourceManager.GetString("MSG_TASK_CREATED", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
         '''  Looks up a localized string similar to Error.
         '''</summary>
         Friend ReadOnly Property MSG_TITLE_ERROR() As String
@@ -837,6 +846,15 @@ Namespace My.Resources
         Friend ReadOnly Property TEST_EMAIL_SUBJECT() As String
             Get
                 Return ResourceManager.GetString("TEST_EMAIL_SUBJECT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to About {0}.
+        '''</summary>
+        Friend ReadOnly Property TITLE_ABOUT_FORM() As String
+            Get
+                Return ResourceManager.GetString("TITLE_ABOUT_FORM", resourceCulture)
             End Get
         End Property
 
