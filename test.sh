@@ -32,6 +32,9 @@ id soxsftp >/dev/null 2>&1 || useradd -m soxsftp
 echo 'soxsftp:sox-sftp' | chpasswd
 ssh-keygen -A >/dev/null && mkdir -p /run/sshd
 /usr/sbin/sshd -D -p "$SOX_SFTP_PORT" -o ListenAddress=127.0.0.1 -o PasswordAuthentication=yes -o PidFile="$root/.tools/sshd.pid" > "$root/.tools/sshd.log" 2>&1 &
+for port in "$SOX_FTP_PORT" "$SOX_SMTP_PORT" "$SOX_SFTP_PORT"; do
+  for i in $(seq 1 50); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
+done
 
 passed=0; failed=0
 run() {
