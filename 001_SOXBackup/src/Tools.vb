@@ -274,7 +274,8 @@ Public Class Tools
     ''' </summary>
     Public Shared Sub OpenDocument(sDocument As String)
         If Environment.OSVersion.Platform = PlatformID.Unix Then
-            Process.Start(New ProcessStartInfo("xdg-open", """" & sDocument & """") With {.UseShellExecute = False})
+            ' xdg-open hands the document on and ends at once.
+            Process.Start(New ProcessStartInfo("xdg-open", """" & sDocument & """") With {.UseShellExecute = False}).WaitForExit()
         Else
             Process.Start(sDocument)
         End If
