@@ -19,7 +19,7 @@ stubs/SqlServer/start.sh "$root/.tools/sql" "${SOX_SQL_PORT:-14330}" "$SOX_SQL_P
 trap 'kill $(cat "$root/.tools/sql/server.pid") $(jobs -p) 2>/dev/null' EXIT
 stubs/Sage300/setup-site.sh "$root/.tools/site" "$SOX_SQL_SERVER" sa "$SOX_SQL_PASSWORD" >/dev/null || exit 1
 # 7-Zip, net and the browser stand-ins; a real FTP server (Debian's pyftpdlib) on 127.0.0.1.
-stubs/commands/setup.sh
+stubs/commands/setup.sh || exit 1
 export PATH="$root/stubs/commands:$PATH" NET_USE_FILE="$root/.tools/net-use" XDG_OPEN_LOG="$root/.tools/xdg-open.log" TASK_SCHEDULER_FOLDER="$root/.tools/tasks"
 export SOX_FTP_PORT=${SOX_FTP_PORT:-2121} SOX_FTP_ROOT="$root/.tools/ftp"
 rm -rf "$SOX_FTP_ROOT" && mkdir -p "$SOX_FTP_ROOT"

@@ -19,7 +19,9 @@ Public Class IntegrityRunTests
         Dim settings As New SOXBackupSettings With {
             .WorkingFolder = NewFolder("work"), .TargetFolder = String.Empty, .AccpacDatabases = String.Empty,
             .IntegrityCheck = True, .IntegrityCompany = "SAMINC", .IntegrityLogPath = NewFolder("checks"),
-            .FastDBCheckSettings = New List(Of Credentials) From {FastCredentials("SAMINC", sCompany)}}
+            .FastDBCheckSettings = New List(Of Credentials) From {FastCredentials("SAMINC", sCompany)},
+            .JobName = "Check " & bLoginToAccpac.ToString(), .MailServer = "127.0.0.1", .MailPort = CInt(Environment.GetEnvironmentVariable("SOX_SMTP_PORT")),
+            .MailFrom = "sox@sample.test", .MailTo = "it@sample.test", .MailZipAttachments = True}
         Dim sLog As String = "SAMINC_DIC_" & settings.TodaysDate.ToString("yyyy_MM_dd") & ".log"
 
         Global.SOXBackup.My.MySettings.Default("LoginToAccpacToCheckIntegrity") = bLoginToAccpac
@@ -32,6 +34,14 @@ Public Class IntegrityRunTests
                 Assert.True(File.Exists(Path.Combine(settings.IntegrityLogPath, sLog)))
                 Dim attachments = CType(GetType(frmSetup).GetField("_attachments", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), List(Of String))
                 Assert.Equal({Path.Combine(settings.IntegrityLogPath, sLog)}, attachments)
+
+                ' The run's log goes by mail with the check's log zipped.
+                GetType(frmSetup).GetMethod("MailLog", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {"Succeeded"})
+                Dim sMailbox As String = Path.Combine(Environment.GetEnvironmentVariable("SOX_MAILBOX"), "new")
+                Dim message As String = File.ReadAllText(Directory.GetFiles(sMailbox).OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).Last())
+                Assert.Contains("Subject: Check " & bLoginToAccpac.ToString() & " ", message)
+                Assert.Contains(" Succeeded", message.Split(ControlChars.Lf).First(Function(l) l.StartsWith("Subject:")))
+                Assert.Contains("SOXBackup_Logs.zip", message)
             End Using
         Finally
             Global.SOXBackup.My.MySettings.Default("LoginToAccpacToCheckIntegrity") = True
