@@ -370,16 +370,22 @@ Public Class Tools
     ''' volumes ARCHIVE.001, ARCHIVE.002... of the given size (e.g. 100m).
     ''' </summary>
     Public Function CompressFolder(sFolder As String, sArchive As String, sVolumeSize As String) As Boolean
-        Dim sStep As String = String.Format(My.Resources.MSG_COMPRESS, sFolder, sArchive)
+        For Each sOld As String In Directory.GetFiles(Path.GetDirectoryName(sArchive), Path.GetFileName(sArchive) & ".*")
+            File.Delete(sOld)
+        Next
+        Return SevenZip(String.Format(My.Resources.MSG_COMPRESS, sFolder, sArchive), String.Format("a -t7z -y -v{0} ""{1}"" ""{2}""", sVolumeSize, sArchive, sFolder))
+    End Function
+
+    ''' <summary>
+    ''' Runs 7-Zip for a step of the run, logging how the step went.
+    ''' </summary>
+    Private Function SevenZip(sStep As String, sArguments As String) As Boolean
         If Not SevenZipExists() Then
             LogIt(String.Format(My.Resources.ERROR_SEVEN_ZIP_MISSING, Application.ProductName), EventLogEntryType.Error)
             Return False
         End If
         LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
-        For Each sOld As String In Directory.GetFiles(Path.GetDirectoryName(sArchive), Path.GetFileName(sArchive) & ".*")
-            File.Delete(sOld)
-        Next
-        If RunProgram(Path.Combine(SevenZipPath, "7z.exe"), String.Format("a -t7z -y -v{0} ""{1}"" ""{2}""", sVolumeSize, sArchive, sFolder)) <> 0 Then
+        If RunProgram(Path.Combine(SevenZipPath, "7z.exe"), sArguments) <> 0 Then
             LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
             Return False
         End If
@@ -392,9 +398,16 @@ Public Class Tools
     ''' bLogErrorsOnly.
     ''' </summary>
     Public Function Upload(sLocalFile As String, sRemoteFile As String, bLogErrorsOnly As Boolean) As Boolean
-        Dim sStep As String = String.Format(My.Resources.MSG_UPLOAD, sRemoteFile)
+        Return JobTransfer("STOR", String.Format(My.Resources.MSG_UPLOAD, sRemoteFile), sRemoteFile, sLocalFile, bLogErrorsOnly)
+    End Function
+
+    ''' <summary>
+    ''' A transfer with the job's server for a step of the run; a failure is logged as a warning,
+    ''' which the run's retries decide on.
+    ''' </summary>
+    Private Function JobTransfer(sCommand As String, sStep As String, sRemoteFile As String, sLocalFile As String, bLogErrorsOnly As Boolean) As Boolean
         Try
-            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, "STOR", sRemoteFile, sLocalFile)
+            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, sCommand, sRemoteFile, sLocalFile)
             If Not bLogErrorsOnly Then
                 LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
             End If
@@ -411,19 +424,8 @@ Public Class Tools
     ''' bLogErrorsOnly.
     ''' </summary>
     Public Function Download(sRemoteFile As String, sLocalFile As String, bLogErrorsOnly As Boolean) As Boolean
-        Dim sStep As String = String.Format(My.Resources.MSG_DOWNLOAD, sRemoteFile)
-        Try
-            Directory.CreateDirectory(Path.GetDirectoryName(sLocalFile))
-            Transfer(_settings.FtpServer, _settings.FtpProtocol, _settings.FtpUser, _settings.FtpClearPassword, CStr(_settings.FtpPort), _settings.FtpEnableSSL, _settings.FtpRemotePath, "RETR", sRemoteFile, sLocalFile)
-            If Not bLogErrorsOnly Then
-                LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
-            End If
-            Return True
-        Catch ex As Exception
-            LogIt("    " & ex.Message, EventLogEntryType.Information)
-            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Warning)
-            Return False
-        End Try
+        Directory.CreateDirectory(Path.GetDirectoryName(sLocalFile))
+        Return JobTransfer("RETR", String.Format(My.Resources.MSG_DOWNLOAD, sRemoteFile), sRemoteFile, sLocalFile, bLogErrorsOnly)
     End Function
 
     ''' <summary>
@@ -431,18 +433,7 @@ Public Class Tools
     ''' keeping the archive's folders.
     ''' </summary>
     Public Function DecompressArchive(sArchive As String, sFolder As String) As Boolean
-        Dim sStep As String = String.Format(My.Resources.MSG_DECOMPRESS, sArchive, sFolder)
-        If Not SevenZipExists() Then
-            LogIt(String.Format(My.Resources.ERROR_SEVEN_ZIP_MISSING, Application.ProductName), EventLogEntryType.Error)
-            Return False
-        End If
-        LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
-        If RunProgram(Path.Combine(SevenZipPath, "7z.exe"), String.Format("x -y -o""{0}"" ""{1}""", sFolder, sArchive)) <> 0 Then
-            LogIt(String.Format(My.Resources.MSG_FAILED, sStep), EventLogEntryType.Error)
-            Return False
-        End If
-        LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
-        Return True
+        Return SevenZip(String.Format(My.Resources.MSG_DECOMPRESS, sArchive, sFolder), String.Format("x -y -o""{0}"" ""{1}""", sFolder, sArchive))
     End Function
 
     ''' <summary>

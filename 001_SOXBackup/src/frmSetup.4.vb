@@ -132,14 +132,7 @@ Partial Public Class frmSetup
                 Return
             End If
 
-            If (_mySettings.JobName.Length > 0) Then
-                _myTools.LogIt(lblTaskName.Text & ": " & _mySettings.JobName, EventLogEntryType.Information)
-                _myTools.LogIt(String.Empty, EventLogEntryType.Information)
-            End If
-
-            _myTools.LogIt($"{_mySettings.ProductName} {Tools.BuildNumber}", EventLogEntryType.Information)
-            LogLicense()
-            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.STARTED, Environment.MachineName), EventLogEntryType.Information)
+            LogRunStarted()
             _myTools.LogIt("    " & $"Backing up to archive folder {_mySettings.ArchiveFolder}", EventLogEntryType.Information)
 
             ' Map the required shared folder if necessary
@@ -153,19 +146,8 @@ Partial Public Class frmSetup
 
             compressedFileName = _myTools.AppendPath(_mySettings.WorkingFolder, My.Settings.COMPRESSION_FILENAME)
             'connect to the system database
-            Dim delay As Integer = 1
-            ' Sign-on is retried with a growing delay until BinaryExponentialBackoff returns
-            ' False. If it never succeeds, session stays Nothing and the else branch logs the
-            ' failure.
-            While session Is Nothing
-                session = SignOnToAccpac(_mySettings.AccpacUser, _mySettings.AccpacClearPassword, _mySettings.AccpacLoginDB, _mySettings.AccpacVersion)
-                If session Is Nothing Then
-                    If Not _myTools.BinaryExponentialBackoff(delay) Then
-                        Exit While
-                    End If
-                    delay += 1
-                End If
-            End While
+            ' If sign-on never succeeds, session stays Nothing and the else branch logs the failure.
+            session = SignOnWithRetries(_mySettings.AccpacLoginDB)
             If session IsNot Nothing Then
 
                 'Sign on was successful
@@ -365,6 +347,39 @@ Partial Public Class frmSetup
     End Sub
 
     ''' <summary>
+    ''' Signs on to the database, retrying with a growing delay until BinaryExponentialBackoff
+    ''' returns False; Nothing when sign-on never succeeds.
+    ''' </summary>
+    Private Function SignOnWithRetries(sDatabase As String) As SignOn53
+        Dim session As SignOn53 = Nothing
+        Dim delay As Integer = 1
+        While session Is Nothing
+            session = SignOnToAccpac(_mySettings.AccpacUser, _mySettings.AccpacClearPassword, sDatabase, _mySettings.AccpacVersion)
+            If session Is Nothing Then
+                If Not _myTools.BinaryExponentialBackoff(delay) Then
+                    Exit While
+                End If
+                delay += 1
+            End If
+        End While
+        Return session
+    End Function
+
+    ''' <summary>
+    ''' The lines that open a run's log: the job, the product, the licence and the banner.
+    ''' </summary>
+    Private Sub LogRunStarted()
+        If (_mySettings.JobName.Length > 0) Then
+            _myTools.LogIt(lblTaskName.Text & ": " & _mySettings.JobName, EventLogEntryType.Information)
+            _myTools.LogIt(String.Empty, EventLogEntryType.Information)
+        End If
+
+        _myTools.LogIt($"{_mySettings.ProductName} {Tools.BuildNumber}", EventLogEntryType.Information)
+        LogLicense()
+        _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.STARTED, Environment.MachineName), EventLogEntryType.Information)
+    End Sub
+
+    ''' <summary>
     ''' The mirror of SOXBackup: clear the folders, download and decompress the archive, load the
     ''' companies, copy the shared data back, restore the SQL databases, then check integrity. Any
     ''' early Return skips every later step.
@@ -383,14 +398,7 @@ Partial Public Class frmSetup
                 Return
             End If
 
-            If (_mySettings.JobName.Length > 0) Then
-                _myTools.LogIt(lblTaskName.Text & ": " & _mySettings.JobName, EventLogEntryType.Information)
-                _myTools.LogIt(String.Empty, EventLogEntryType.Information)
-            End If
-
-            _myTools.LogIt($"{_mySettings.ProductName} {Tools.BuildNumber}", EventLogEntryType.Information)
-            LogLicense()
-            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.STARTED, Environment.MachineName), EventLogEntryType.Information)
+            LogRunStarted()
             _myTools.LogIt("    " & $"Restoring from archive folder {_mySettings.ArchiveFolder}", EventLogEntryType.Information)
 
             ' Download the upload list, then every file it names, with the upload's back-off.
@@ -443,16 +451,7 @@ Partial Public Class frmSetup
             End If
 
             OrgIDs = _mySettings.OrgIDs
-            Dim delaySignOn As Integer = 1
-            While session Is Nothing
-                session = SignOnToAccpac(_mySettings.AccpacUser, _mySettings.AccpacClearPassword, _mySettings.AccpacLoginDB, _mySettings.AccpacVersion)
-                If session Is Nothing Then
-                    If Not _myTools.BinaryExponentialBackoff(delaySignOn) Then
-                        Exit While
-                    End If
-                    delaySignOn += 1
-                End If
-            End While
+            session = SignOnWithRetries(_mySettings.AccpacLoginDB)
             If session Is Nothing Then
                 _myTools.LogIt(String.Format(My.Resources.ERROR_ACCPAC_SIGNON_FAILED, _mySettings.AccpacLoginDB), EventLogEntryType.Error)
             Else
@@ -637,18 +636,9 @@ Partial Public Class frmSetup
                     ' testResults.
                     If LoginToAccpacToCheckIntegrity Then
 
-                        Dim delay As Integer = 1
-                        ' Same retry pattern as the main sign-on, but this one signs on to the org
-                        ' being checked rather than to AccpacLoginDB.
-                        While session Is Nothing
-                            session = SignOnToAccpac(_mySettings.AccpacUser, _mySettings.AccpacClearPassword, OrgIDs(i), _mySettings.AccpacVersion)
-                            If session Is Nothing Then
-                                If Not _myTools.BinaryExponentialBackoff(delay) Then
-                                    Exit While
-                                End If
-                                delay += 1
-                            End If
-                        End While
+                        ' Same retries as the main sign-on, but this one signs on to the org being
+                        ' checked rather than to AccpacLoginDB.
+                        session = SignOnWithRetries(OrgIDs(i))
 
 
                         If session IsNot Nothing Then

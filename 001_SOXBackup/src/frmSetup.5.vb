@@ -149,30 +149,34 @@ Partial Public Class frmSetup
         ClearSqldbSettings()
     End Sub
     Private Sub btnSQLServerSignonTest_Click(sender As Object, e As EventArgs) Handles btnSQLServerSignonTest.Click
+        If Not SqldbCredentialsValid(True) Then Exit Sub
+        SqlSignOnTest(btnSQLServerSignonTest, Me.cboSQLServerName.Text, Me.txtSQLServerLoginID.Text, Me.txtSQLServerPassword.Text, cboSQLDatabaseName.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Logs in to the SQL Server database, reporting in the Log tab and a message box.
+    ''' </summary>
+    Private Sub SqlSignOnTest(button As Button, sServer As String, sLogin As String, sPassword As String, sDatabase As String)
         Dim sConnStr As String
         Dim sqlConn As SqlConnection
         Dim sPrompt As String
-        If Not SqldbCredentialsValid(True) Then Exit Sub
         ' The form stays disabled while Open blocks, which prevents a second click or edits during
         ' the test. The Finally block always re-enables it.
         Me.Enabled = False
         Me.Cursor = Cursors.WaitCursor
-        sConnStr = _myTools.BuildConnectionString(Me.cboSQLServerName.Text,
-                                                  Me.txtSQLServerLoginID.Text,
-                                                  Me.txtSQLServerPassword.Text,
-                                                  cboSQLDatabaseName.Text)
+        sConnStr = _myTools.BuildConnectionString(sServer, sLogin, sPassword, sDatabase)
         sqlConn = New SqlConnection(sConnStr)
         Try
             _myTools.LogClear()
-            _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, btnSQLServerSignonTest.Text), EventLogEntryType.Information)
+            _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, button.Text), EventLogEntryType.Information)
             sqlConn.Open()
-            sPrompt = String.Format(My.Resources.MSG_SUCCEEDED, btnSQLServerSignonTest.Text)
+            sPrompt = String.Format(My.Resources.MSG_SUCCEEDED, button.Text)
             _myTools.LogIt(sPrompt, EventLogEntryType.Information)
             MsgBox(sPrompt, MsgBoxStyle.Information, _mySettings.ProductName)
         Catch ex As Exception
             _myTools.LogIt(ex.Message, EventLogEntryType.Information)
-            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, btnSQLServerSignonTest.Text), EventLogEntryType.Information)
-            MsgBox(String.Format(My.Resources.MSG_FAILED, btnSQLServerSignonTest.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
+            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, button.Text), EventLogEntryType.Information)
+            MsgBox(String.Format(My.Resources.MSG_FAILED, button.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
         Finally
             ' ClearPool discards the pooled connections for this connection string, so a later
             ' test with the same settings performs a fresh login instead of reusing a pooled one.

@@ -491,28 +491,8 @@ Partial Public Class frmSetup
     End Sub
 
     Private Sub btnServerSignonTest_Click(sender As Object, e As EventArgs) Handles btnServerSignonTest.Click
-        Dim sqlConn As SqlClient.SqlConnection
-        Dim sPrompt As String
         If Not FastDbToolsCredentialsValid() Then Exit Sub
-        Me.Enabled = False
-        Me.Cursor = Cursors.WaitCursor
-        sqlConn = New SqlClient.SqlConnection(_myTools.BuildConnectionString(cboServerName.Text, txtServerLoginID.Text, txtServerPassword.Text, cboDatabaseName.Text))
-        Try
-            _myTools.LogClear()
-            _myTools.LogIt(String.Format(My.Resources.MSG_STARTED, btnServerSignonTest.Text), EventLogEntryType.Information)
-            sqlConn.Open()
-            sPrompt = String.Format(My.Resources.MSG_SUCCEEDED, btnServerSignonTest.Text)
-            _myTools.LogIt(sPrompt, EventLogEntryType.Information)
-            MsgBox(sPrompt, MsgBoxStyle.Information, _mySettings.ProductName)
-        Catch ex As Exception
-            _myTools.LogIt(ex.Message, EventLogEntryType.Information)
-            _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, btnServerSignonTest.Text), EventLogEntryType.Information)
-            MsgBox(String.Format(My.Resources.MSG_FAILED, btnServerSignonTest.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
-        Finally
-            SqlClient.SqlConnection.ClearPool(sqlConn)
-            Me.Cursor = Cursors.Default
-            Me.Enabled = True
-        End Try
+        SqlSignOnTest(btnServerSignonTest, cboServerName.Text, txtServerLoginID.Text, txtServerPassword.Text, cboDatabaseName.Text)
     End Sub
 
     ''' <summary>
