@@ -322,13 +322,7 @@ Partial Public Class frmSetup
             End If
 
             ' Reached after a full upload, when uploading is off, or after a failed sign-on.
-            CheckDataIntegrity(dbLoaded)
-            RemoveArchiveDirectories()
-            RemoveIntegrityCheckFiles()
-            LogArchiveContents()
-
-            elapsedTime.Stop()
-            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.COMPLETED, Environment.MachineName) & " " & String.Format(My.Resources.MSG_TOTAL_TIME, _myTools.ElapsedTime(elapsedTime)), EventLogEntryType.Information)
+            FinishRun(dbLoaded, elapsedTime)
 
         Catch ex As Exception
             elapsedTime.Stop()
@@ -377,6 +371,20 @@ Partial Public Class frmSetup
         _myTools.LogIt($"{_mySettings.ProductName} {Tools.BuildNumber}", EventLogEntryType.Information)
         LogLicense()
         _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.STARTED, Environment.MachineName), EventLogEntryType.Information)
+    End Sub
+
+    ''' <summary>
+    ''' The closing steps of a run: the integrity checks, the pruning, the archive's contents and
+    ''' the closing banner.
+    ''' </summary>
+    Private Sub FinishRun(dbLoaded As Dictionary(Of String, Boolean), elapsedTime As Stopwatch)
+        CheckDataIntegrity(dbLoaded)
+        RemoveArchiveDirectories()
+        RemoveIntegrityCheckFiles()
+        LogArchiveContents()
+
+        elapsedTime.Stop()
+        _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.COMPLETED, Environment.MachineName) & " " & String.Format(My.Resources.MSG_TOTAL_TIME, _myTools.ElapsedTime(elapsedTime)), EventLogEntryType.Information)
     End Sub
 
     ''' <summary>
@@ -495,13 +503,7 @@ Partial Public Class frmSetup
                 _myTools.ClearFolder(_mySettings.DownloadFolder, True)
             End If
 
-            CheckDataIntegrity(dbLoaded)
-            RemoveArchiveDirectories()
-            RemoveIntegrityCheckFiles()
-            LogArchiveContents()
-
-            elapsedTime.Stop()
-            _myTools.LogIt(String.Format(My.Resources.LOG_BANNER, _mySettings.Mode, My.Resources.COMPLETED, Environment.MachineName) & " " & String.Format(My.Resources.MSG_TOTAL_TIME, _myTools.ElapsedTime(elapsedTime)), EventLogEntryType.Information)
+            FinishRun(dbLoaded, elapsedTime)
 
         Catch ex As Exception
             elapsedTime.Stop()
