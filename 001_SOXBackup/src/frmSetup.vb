@@ -561,6 +561,7 @@ Partial Public Class frmSetup
             box.Text = CStr(box.Tag)
         End If
     End Sub
+
     ''' <summary>
     ''' The port follows the protocol's default port (FTP 21, SFTP 22); SSL applies to FTP only.
     ''' </summary>
@@ -586,6 +587,7 @@ Partial Public Class frmSetup
         txtSMTPPassword.Text = New TripleDES().Decrypt(_mySettings.StrToPassword(My.Settings.DEFAULT_SMTP_ENCODED_PASSWORD))
         txtMailSubject.Text = _mySettings.DefaultMailSubject
     End Sub
+
     ''' <summary>
     ''' When the daily scheduled task runs the job.
     ''' </summary>
@@ -668,4 +670,5 @@ Partial Public Class frmSetup
     Private Sub LicenseInformationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LicenseInformationToolStripMenuItem.Click
         ShowLicense()
     End Sub
+
 End Class
