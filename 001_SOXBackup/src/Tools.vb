@@ -55,10 +55,7 @@ Public Class Tools
            _settings.LogLevel.ToUpper() = My.Settings.LOG_LEVEL_SUMMARY.ToUpper() Then
             Return
         End If
-        Dim sLine As String = Format(Now, "yyyy-MM-dd HH:mm:ss") & " " & sMessage
-        If entryType = EventLogEntryType.Error Then
-            sLine = Format(Now, "yyyy-MM-dd HH:mm:ss") & " ERROR: " & sMessage
-        End If
+        Dim sLine As String = Format(Now, "yyyy-MM-dd HH:mm:ss") & If(entryType = EventLogEntryType.Error, " ERROR: ", " ") & sMessage
         LogAppend(sLine)
         Try
             File.AppendAllText(LogFile, sLine & Environment.NewLine)
