@@ -124,15 +124,16 @@ Partial Public Class frmSetup
     ''' The company's saved credentials, or empty ones (no server) when none are saved.
     ''' </summary>
     Private Function GetFastDbLoadCredentials(sOrgId As String) As Credentials
-        If _dFastDbLoadCredentials.ContainsKey(sOrgId) Then
-            Return _dFastDbLoadCredentials(sOrgId)
-        End If
-        Return New Credentials With {.OrgID = sOrgId}
+        Return SavedCredentials(_dFastDbLoadCredentials, sOrgId)
     End Function
 
     Private Function GetFastDbCheckCredentials(sOrgId As String) As Credentials
-        If _dFastDbCheckCredentials.ContainsKey(sOrgId) Then
-            Return _dFastDbCheckCredentials(sOrgId)
+        Return SavedCredentials(_dFastDbCheckCredentials, sOrgId)
+    End Function
+
+    Private Shared Function SavedCredentials(saved As Dictionary(Of String, Credentials), sOrgId As String) As Credentials
+        If saved.ContainsKey(sOrgId) Then
+            Return saved(sOrgId)
         End If
         Return New Credentials With {.OrgID = sOrgId}
     End Function
