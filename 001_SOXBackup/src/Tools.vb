@@ -340,13 +340,7 @@ Public Class Tools
         Dim timer As Stopwatch = Stopwatch.StartNew()
         LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
         Try
-            Using conn As New SqlClient.SqlConnection(BuildConnectionString(database.ServerName, database.UserID, database.ClearPassword, "master"))
-                conn.Open()
-                Dim cmd As New SqlClient.SqlCommand("BACKUP DATABASE [" & database.Database.Replace("]", "]]") & "] TO DISK = @file WITH INIT", conn)
-                cmd.Parameters.AddWithValue("@file", sBackupFile)
-                cmd.CommandTimeout = 0
-                cmd.ExecuteNonQuery()
-            End Using
+            ExecuteOnMaster(database, "BACKUP DATABASE [{0}] TO DISK = @file WITH INIT", sBackupFile)
             Dim sCopy As String = Path.Combine(sFolder, Path.GetFileName(sBackupFile))
             If Path.GetFullPath(sCopy) <> Path.GetFullPath(sBackupFile) Then
                 Directory.CreateDirectory(sFolder)
@@ -361,6 +355,18 @@ Public Class Tools
             Return False
         End Try
     End Function
+
+    ' Runs a BACKUP or RESTORE statement for the database (its name in place of {0}) on its
+    ' server's master database, with the backup file as @file.
+    Private Sub ExecuteOnMaster(database As MSSQLDatabase, sStatement As String, sBackupFile As String)
+        Using conn As New SqlClient.SqlConnection(BuildConnectionString(database.ServerName, database.UserID, database.ClearPassword, "master"))
+            conn.Open()
+            Dim cmd As New SqlClient.SqlCommand(String.Format(sStatement, database.Database.Replace("]", "]]")), conn)
+            cmd.Parameters.AddWithValue("@file", sBackupFile)
+            cmd.CommandTimeout = 0
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
 
     ''' <summary>
     ''' Compresses the folder (the folder itself, so the archive holds it by name) with 7-Zip into
@@ -443,13 +449,7 @@ Public Class Tools
         Dim sStep As String = String.Format(My.Resources.MSG_SQL_RESTORE, database.Database, sBackupFile)
         LogIt(String.Format(My.Resources.MSG_STARTED, sStep), EventLogEntryType.Information)
         Try
-            Using conn As New SqlClient.SqlConnection(BuildConnectionString(database.ServerName, database.UserID, database.ClearPassword, "master"))
-                conn.Open()
-                Dim cmd As New SqlClient.SqlCommand("RESTORE DATABASE [" & database.Database.Replace("]", "]]") & "] FROM DISK = @file WITH REPLACE", conn)
-                cmd.Parameters.AddWithValue("@file", sBackupFile)
-                cmd.CommandTimeout = 0
-                cmd.ExecuteNonQuery()
-            End Using
+            ExecuteOnMaster(database, "RESTORE DATABASE [{0}] FROM DISK = @file WITH REPLACE", sBackupFile)
             SqlClient.SqlConnection.ClearAllPools()
             LogIt(String.Format(My.Resources.MSG_SUCCEEDED, sStep), EventLogEntryType.Information)
             Return True
