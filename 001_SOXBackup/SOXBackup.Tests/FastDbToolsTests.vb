@@ -84,4 +84,17 @@ Public Class FastDbToolsTests
         session.SignMeOff()
     End Sub
 
+    <Fact>
+    Public Sub ADumpOrLoadThatFailsReturnsFalse()
+        Dim sDatabase As String = NewDatabase("FAIL", CompanyTables)
+        Dim sBlocked As String = Path.Combine(Path.GetTempPath(), "dump_" & sDatabase)
+        Directory.CreateDirectory(sBlocked)
+        File.WriteAllText(Path.Combine(sBlocked, "SAMLTD"), "a file where the data folder goes")
+        Assert.False(New SignOn53(New Tools()).FastDumpCompany(sBlocked, FastCredentials("SAMLTD", sDatabase)))
+
+        Dim sFolder As String = Dump("SAMLTD", NewDatabase("PART", CompanyTables))
+        File.Delete(Path.Combine(sFolder, "SAMLTD", "APOBL.csv"))
+        Assert.False(New SignOn53(New Tools()).FastLoadCompany(sFolder, FastCredentials("SAMLTD", NewDatabase("TOPART"))))
+    End Sub
+
 End Class

@@ -163,6 +163,7 @@ Public Class SignOn53
             If Not myDB.Dump(myConn, String.Format(My.Resources.FAST_DBDUMP_METER_TITLE, credentials.Database), credentials.Database, myFolderDir, credentials.OrgID, LansaTra.DBToolsLib.Dataset.DataFormat.CSV) Then
                 myTimer.[Stop]()
                 _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBDUMP_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+                Return False
             Else
                 myTimer.[Stop]()
                 _myTools.LogIt(String.Format(My.Resources.MSG_FAST_DBDUMP_COMPLETED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
@@ -280,6 +281,7 @@ Public Class SignOn53
             If Not myDB.Load(myConn, String.Format(My.Resources.FAST_DBLOAD_METER_TITLE, credentials.Database), credentials.Database, myFolderDir, credentials.OrgID, credentials.OrgIDRestoreAs, 0) Then
                 myTimer.[Stop]()
                 _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBLOAD_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+                Return False
             Else
                 myTimer.[Stop]()
                 _myTools.LogIt(String.Format(My.Resources.MSG_FAST_DBLOAD_COMPLETED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
