@@ -23,6 +23,12 @@ Public Class SetupWindowTests
     Public Sub CompaniesWithTheirCredentialsAreSavedAndReopened()
         Dim sFile As String = NewSettingsFile()
         Using form As frmSetup = OpenWindow(sFile), answers As New Dialogs(form)
+            Dim sPort As String = form.txtFtpPort.Text
+            form.txtFtpPort.Text = String.Empty
+            Click(form.btnSave)
+            Assert.Contains("could not save the settings file", answers.Messages.Single())
+            Assert.False(File.Exists(sFile))
+            form.txtFtpPort.Text = sPort
             form.txtTaskName.Text = "Nightly"
             form.cboAccpacDB_add.Text = "SAMLTD"
             form.chkUseFastDbTools.Checked = True

@@ -823,8 +823,9 @@ Partial Public Class frmSetup
         Catch ex As Exception
             'Reading form fields failed
             _myTools.LogIt(ex.Message, EventLogEntryType.Information)
-            ' The cause goes only to the log. The caller just sees False, and btnSave_Click then
-            ' saves nothing.
+            ' The cause is logged and shown to the user. The caller sees False, and btnSave_Click
+            ' then saves nothing.
+            MsgBox(String.Format(My.Resources.ERROR_SAVE_SETTINGS, _mySettings.ProductName, txtSettingsFile.Text, ex.Message), CType(MsgBoxStyle.DefaultButton1 + MsgBoxStyle.Exclamation, MsgBoxStyle), _mySettings.ProductName)
             Return False
         End Try
 
