@@ -288,7 +288,7 @@ Public Class SQLServerFileDialog
 
                             For Each currentNode As TreeNode In nodeCollection
 
-                                If currentNode.Text = sPath Then
+                                If UCase(currentNode.Text) = UCase(sPath) Then
                                     nodeSelected = currentNode
                                     nodeCollection = currentNode.Nodes
 

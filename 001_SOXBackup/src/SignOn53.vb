@@ -90,10 +90,11 @@ Public Class SignOn53
         End If
 
         Try
-            'Close the Accpac session in Sage 300 ERP.
-            DBLinkCmpR.Close()
-            DBLinkCmpRW.Close()
-            DBLinkSysRW.Close()
+            'Close the Accpac session in Sage 300 ERP. The system link is the read/write company
+            'link when signed on to a system database, and a partial sign-on leaves links Nothing.
+            DBLinkCmpR?.Close()
+            DBLinkCmpRW?.Close()
+            If DBLinkSysRW IsNot DBLinkCmpRW Then DBLinkSysRW?.Close()
             Session.Close()
 
             _myTools.LogIt(My.Resources.SIGNOFF_MESSAGE, EventLogEntryType.Information)

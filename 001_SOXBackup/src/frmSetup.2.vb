@@ -110,7 +110,7 @@ Partial Public Class frmSetup
                 _myTools.WriteToEventLog(String.Format(My.Resources.ERROR_SETTINGS_FILE_INVALID, sFile, lblSettingsFile.Text), Application.ProductName, EventLogEntryType.Error, "Application")
             End Try
         Else
-            _myTools.WriteToEventLog(String.Format(My.Resources.ERROR_SETTINGS_FILE_NOT_EXIST, sFile, txtSettingsFile.Text), Application.ProductName, EventLogEntryType.Error, "Application")
+            _myTools.WriteToEventLog(String.Format(My.Resources.ERROR_SETTINGS_FILE_NOT_EXIST, sFile, lblSettingsFile.Text), Application.ProductName, EventLogEntryType.Error, "Application")
         End If
         Return Nothing
     End Function
@@ -149,7 +149,7 @@ Partial Public Class frmSetup
                 ' After a failure, the error is logged and result is returned as it stands. That
                 ' is the default object if deserialization failed, or the deserialized one if a
                 ' later step threw.
-                _myTools.WriteToEventLog(String.Format(My.Resources.ERROR_READ_SETTINGS, Application.ProductName, txtSettingsFile.Text), 1, EventLogEntryType.Information, "Application")
+                _myTools.WriteToEventLog(String.Format(My.Resources.ERROR_READ_SETTINGS, Application.ProductName, txtSettingsFile.Text), Application.ProductName, EventLogEntryType.Error, "Application")
             End Try
         End If
         Return result

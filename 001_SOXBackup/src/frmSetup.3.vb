@@ -623,12 +623,13 @@ Partial Public Class frmSetup
 
     ''' <summary>
     ''' KeyDown runs before KeyPress for the same key, so the flag set here decides whether the
-    ''' following KeyPress is suppressed. Only digits, keypad digits and Backspace pass.
+    ''' following KeyPress is suppressed. Only digits, keypad digits and Backspace pass; a digit key
+    ''' held with Shift gives a symbol, so it does not.
     ''' </summary>
     Private Sub IsKeyNonNumeric(keyCode As System.Windows.Forms.Keys)
 
         _nonNumberEntered = False
-        If (keyCode < Keys.D0 OrElse keyCode > Keys.D9) Then
+        If (keyCode < Keys.D0 OrElse keyCode > Keys.D9) OrElse (Control.ModifierKeys And Keys.Shift) = Keys.Shift Then
             If (keyCode < Keys.NumPad0 OrElse keyCode > Keys.NumPad9) Then
                 ' Keys such as Delete and the arrows raise no KeyPress, so the flag has no effect
                 ' on them.

@@ -178,8 +178,10 @@ Partial Public Class frmSetup
             _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, button.Text), EventLogEntryType.Information)
             MsgBox(String.Format(My.Resources.MSG_FAILED, button.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
         Finally
-            ' ClearPool discards the pooled connections for this connection string, so a later
-            ' test with the same settings performs a fresh login instead of reusing a pooled one.
+            ' The connection is closed, and ClearPool discards the pooled connections for this
+            ' connection string, so a later test with the same settings performs a fresh login
+            ' instead of reusing a pooled one.
+            sqlConn.Close()
             SqlClient.SqlConnection.ClearPool(sqlConn)
             Me.Cursor = Cursors.Default
             Me.Enabled = True
@@ -220,7 +222,8 @@ Partial Public Class frmSetup
                 End Select
                 nRes = _orgs.GetNext(orgBusObj)
             End While
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, CType(MsgBoxStyle.DefaultButton1 + MsgBoxStyle.Critical, MsgBoxStyle), Me.Text)
         Finally
             Me.cboAccpacLoginDB.Items.Clear()
             Me.cboIntegrityCompany_Add.Items.Clear()
@@ -392,6 +395,7 @@ Partial Public Class frmSetup
             _myTools.LogIt(String.Format(My.Resources.MSG_FAILED, btnIntegrityServerSignonTest.Text), EventLogEntryType.Information)
             MsgBox(String.Format(My.Resources.MSG_FAILED, btnIntegrityServerSignonTest.Text) & " " & My.Resources.MSG_SEE_LOG_TAB, MsgBoxStyle.Critical, _mySettings.ProductName)
         Finally
+            sqlConn.Close()
             SqlClient.SqlConnection.ClearPool(sqlConn)
             Me.Cursor = Cursors.Default
             Me.Enabled = True
