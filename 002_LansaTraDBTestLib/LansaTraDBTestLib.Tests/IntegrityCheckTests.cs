@@ -68,6 +68,27 @@ namespace LansaTra.DBTestLib.Tests {
     }
 
     [Fact]
+    public void AQuoteCountsAllItsMiscellaneousChargesInItsTotals() {
+      string logFile = Path.GetTempFileName();
+      string amounts = "TBASE1 decimal(19,3) NOT NULL, TBASE2 decimal(19,3) NOT NULL, TBASE3 decimal(19,3) NOT NULL, TBASE4 decimal(19,3) NOT NULL, TBASE5 decimal(19,3) NOT NULL";
+      using (SqlConnection conn = StandIn.NewDatabase(
+        "CREATE TABLE CSAPP (SELECTOR char(2) NOT NULL, PGMVER char(3) NOT NULL, PRIMARY KEY (SELECTOR))",
+        "CREATE TABLE OEORDH (ORDUNIQ int NOT NULL, ORDNUMBER char(22) NOT NULL, ORDTOTAL decimal(19,3) NOT NULL, ORDMTOTAL decimal(19,3) NOT NULL, ORDLINES smallint NOT NULL, " + amounts
+          + ", TERMTTLDUE decimal(19,3) NOT NULL, DISCAVAIL decimal(19,3) NOT NULL, ORDFISCYR char(4) NOT NULL, COMPLETE smallint NOT NULL, [TYPE] smallint NOT NULL, PRIMARY KEY (ORDUNIQ))",
+        "CREATE TABLE OEORDD (ORDUNIQ int NOT NULL, LINENUM int NOT NULL, LINETYPE smallint NOT NULL, COMPLETE smallint NOT NULL, EXTINVMISC decimal(19,3) NOT NULL, " + amounts + ", PRIMARY KEY (ORDUNIQ, LINENUM))",
+        "CREATE TABLE OETERMO (ORDUNIQ int NOT NULL, PAYMENT int NOT NULL, DUEAMT decimal(19,3) NOT NULL, DISCAMT decimal(19,3) NOT NULL, PRIMARY KEY (ORDUNIQ, PAYMENT))",
+        "INSERT INTO CSAPP VALUES ('OE', '67A')",
+        "INSERT INTO OEORDH VALUES (1, 'ORD1', 99, 5, 2, 0, 0, 0, 0, 0, 0, 0, '2026', 1, 4)",
+        "INSERT INTO OEORDD VALUES (1, 1, 1, 0, 100, 0, 0, 0, 0, 0)",
+        "INSERT INTO OEORDD VALUES (1, 2, 2, 2, 5, 0, 0, 0, 0, 0)"))
+        Assert.True(TestRunner.Run(conn, false, logFile, e => true, new TestResults()));
+
+      string log = File.ReadAllText(logFile);
+      Assert.Contains("E: Order Number ORD1 has the following errors:" + Environment.NewLine + "     Total Amount Items 99.000.", log);
+      Assert.DoesNotContain("Miscellaneous", log);
+    }
+
+    [Fact]
     public void ACallbackAnsweringFalseStopsTheRun() {
       string logFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".log");
       TestResults results = new TestResults();

@@ -14,11 +14,12 @@ namespace LansaTra.DBTestLib.Tests {
     }
 
     [Fact]
-    public void GlobalLabelsWinOverTableLabelsAndUnknownFieldsKeepTheirName() {
+    public void TableLabelsWinOverGlobalLabelsAndUnknownFieldsKeepTheirName() {
       LanguageDictionary dict = Sample();
       dict.Labels.Add(new LanguageGlobalLabel { Name = "Vendor", Fields = new List<string> { "VENDORID" } });
 
-      Assert.Equal("Vendor", dict.GetLabel("APVEN", "VENDORID"));
+      Assert.Equal("Vendor Number", dict.GetLabel("APVEN", "VENDORID"));
+      Assert.Equal("Vendor", dict.GetLabel("ARCUS", "VENDORID"));
       Assert.Equal("Short Name", dict.GetLabel("APVEN", "SHORTNAME"));
       Assert.Equal("SHORTNAME", dict.GetLabel("APOBL", "SHORTNAME"));
       Assert.False(dict.LabelDefined("APOBL", "SHORTNAME"));

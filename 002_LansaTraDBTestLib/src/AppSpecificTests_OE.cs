@@ -170,7 +170,7 @@ namespace LansaTra.DBTestLib
                     decimal sumTBASE4 = TestContext.rdrGetDecimal(rdr, "sumTBASE4");
                     decimal sumTBASE5 = TestContext.rdrGetDecimal(rdr, "sumTBASE5");
                     decimal sumORDTOTAL = TestContext.rdrGetDecimal(rdr, "sumORDTOTAL");
-                    decimal sumORDMTOTAL = TestContext.rdrGetDecimal(rdr, "sumORDMTOTAL");
+                    decimal sumORDMTOTAL = TestContext.rdrGetDecimal(rdr, "sumORDMTOTAL") + TestContext.rdrGetDecimal(rdr, "sumORDMTOTALq");
                     decimal sumDUEAMT = TestContext.rdrGetDecimal(rdr, "sumDUEAMT");
                     decimal sumDISCAMT = TestContext.rdrGetDecimal(rdr, "sumDISCAMT");
                     Int32 cntORDLINES = TestContext.rdrGetInt32(rdr, "cntORDLINES");

@@ -57,12 +57,12 @@ namespace LansaTra.DBTestLib {
             _dTableFieldLabels.Add(sTableField, f.Label);
           }
       }
-      // A global label takes precedence over a table-specific label. A field with no label falls
-      // back to its own name.
-      sTableField = "*." + sField;
+      // A table-specific label takes precedence over a global label: a table keeps its own label
+      // only where it differs from the global one. A field with no label falls back to its own name.
+      sTableField = sTable + "." + sField;
       if (_dTableFieldLabels.ContainsKey(sTableField))
         return _dTableFieldLabels[sTableField];
-      sTableField = sTable + "." + sField;
+      sTableField = "*." + sField;
       if (_dTableFieldLabels.ContainsKey(sTableField))
         return _dTableFieldLabels[sTableField];
       return sField;
