@@ -990,11 +990,11 @@ namespace LansaTra.DBTestLib
             TestProlog("Checking Last Posting Sequences Sent to GL values...");
             numTests++;
 
-            // Rows come from posting journals not yet sent to GL (SWPOSTGL=0). Grouping by
-            // POSTSEQNCE yields one row per unsent sequence for each batch type.
+            // Rows come from posting journals not yet sent to GL (SWPOSTGL=0): one row per batch
+            // type, with its lowest unsent sequence.
             sql = "select TYPEBTCH, MIN(POSTSEQNCE) from APPJS"
                 + " where SWPOSTGL=0"
-                + " group by TYPEBTCH, POSTSEQNCE";
+                + " group by TYPEBTCH";
 
             SqlDataReader rdr = null;
             String s = null;

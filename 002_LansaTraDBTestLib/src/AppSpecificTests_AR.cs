@@ -1153,7 +1153,7 @@ namespace LansaTra.DBTestLib
 
             // For each batch type, the lowest sequence not yet posted to GL is compared with the
             // last sequence ARINFO records as sent to GL.
-            string sqlStatement = "select TYPEBTCH, MIN(POSTSEQNCE) from ARPJS where SWPOSTGL=0 group by TYPEBTCH, POSTSEQNCE";
+            string sqlStatement = "select TYPEBTCH, MIN(POSTSEQNCE) from ARPJS where SWPOSTGL=0 group by TYPEBTCH";
 
             SqlDataReader rdr = null;
             try

@@ -27,10 +27,11 @@ namespace LansaTra.DBTestLib
             bool ret = true;
 
             // This is a plain assignment, not &=, so the combined result starts from whether the
-            // user list could be read. Every later test compares against this dictionary. If the
-            // read fails, it stays empty and every assigned user would be reported as
+            // user list could be read. Every later test compares against this dictionary, so when
+            // the read fails none of them runs: each would report every assigned user as
             // non-existent.
             ret = readUsers();
+            if (!ret) return ret;
             ret &= testUserAuthorizations();
             // Process flows are only checked when the AS version sorts at or after "61A". This is
             // an ordinal string comparison, so version codes must keep a fixed width and format

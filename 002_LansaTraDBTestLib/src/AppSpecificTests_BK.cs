@@ -288,9 +288,9 @@ namespace LansaTra.DBTestLib
                     int myErrorCount = 0;
                     if (myReader.Read())
                     {
-                        // An error is reported only when a used sequence is strictly greater than
-                        // the stored next value. Equal counts as consistent here.
-                        if (myReader.GetDecimal(0) > bkopt_NextPostSeq)
+                        // An error is reported when a used sequence is at or above the stored next
+                        // value, which the next posting would then reuse.
+                        if (myReader.GetDecimal(0) >= bkopt_NextPostSeq)
                         {
                             String trsDesc;
                             myErrorCount++;
