@@ -28,7 +28,7 @@ Partial Class SQLServerFileDialog
         Me.TreeView1 = New System.Windows.Forms.TreeView()
         Me.txtFileName = New System.Windows.Forms.TextBox()
         Me.lblFileName = New System.Windows.Forms.Label()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblSelectedFile = New System.Windows.Forms.Label()
         Me.txtSelectedFile = New System.Windows.Forms.TextBox()
         Me.OK_Button = New System.Windows.Forms.Button()
         Me.Cancel_Button = New System.Windows.Forms.Button()
@@ -68,14 +68,14 @@ Partial Class SQLServerFileDialog
         Me.lblFileName.TabIndex = 29
         Me.lblFileName.Text = "File Name"
         '
-        'Label2
+        'lblSelectedFile
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(5, 308)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(68, 13)
-        Me.Label2.TabIndex = 30
-        Me.Label2.Text = "Selected File"
+        Me.lblSelectedFile.AutoSize = True
+        Me.lblSelectedFile.Location = New System.Drawing.Point(5, 308)
+        Me.lblSelectedFile.Name = "lblSelectedFile"
+        Me.lblSelectedFile.Size = New System.Drawing.Size(68, 13)
+        Me.lblSelectedFile.TabIndex = 30
+        Me.lblSelectedFile.Text = "Selected File"
         '
         'txtSelectedFile
         '
@@ -114,7 +114,7 @@ Partial Class SQLServerFileDialog
         Me.Controls.Add(Me.Cancel_Button)
         Me.Controls.Add(Me.OK_Button)
         Me.Controls.Add(Me.txtSelectedFile)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblSelectedFile)
         Me.Controls.Add(Me.lblFileName)
         Me.Controls.Add(Me.txtFileName)
         Me.Controls.Add(Me.TreeView1)
@@ -133,7 +133,7 @@ Partial Class SQLServerFileDialog
     Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
     Friend WithEvents txtFileName As System.Windows.Forms.TextBox
     Friend WithEvents lblFileName As System.Windows.Forms.Label
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblSelectedFile As System.Windows.Forms.Label
     Friend WithEvents txtSelectedFile As System.Windows.Forms.TextBox
     Friend WithEvents OK_Button As System.Windows.Forms.Button
     Friend WithEvents Cancel_Button As System.Windows.Forms.Button

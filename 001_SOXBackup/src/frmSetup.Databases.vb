@@ -49,13 +49,13 @@ Partial Public Class frmSetup
             sDB = String.Empty
         End If
         Me.cboSQLDatabaseName.Text = sDB
-        Dim s As MSSQLDatabase = GetMssqlServerDatabase(sDB)
-        Me.cboSQLServerName.Text = s.ServerName
-        Me.txtSQLServerLoginID.Text = s.UserID
-        Me.txtSQLServerPassword.Text = s.ClearPassword
-        Me.cboSQLDatabaseName.Text = s.Database
-        Me.txtSQLDevice.Text = s.FileDevice
-        Me.txtSQLFile.Text = s.FilePath
+        Dim database As MSSQLDatabase = GetMssqlServerDatabase(sDB)
+        Me.cboSQLServerName.Text = database.ServerName
+        Me.txtSQLServerLoginID.Text = database.UserID
+        Me.txtSQLServerPassword.Text = database.ClearPassword
+        Me.cboSQLDatabaseName.Text = database.Database
+        Me.txtSQLDevice.Text = database.FileDevice
+        Me.txtSQLFile.Text = database.FilePath
     End Sub
 
     Private Sub btnBrowseSQLDevice_Click(sender As Object, e As EventArgs) Handles btnBrowseSQLDevice.Click
@@ -352,7 +352,7 @@ Partial Public Class frmSetup
             Return False
         End If
         If Me.txtIntegrityServerLoginID.Text = String.Empty Then
-            MsgBox(String.Format(My.Resources.ERROR_BLANK, Me.lblTargetlIntegrityLoginID.Text), MsgBoxStyle.Exclamation, Me.Text)
+            MsgBox(String.Format(My.Resources.ERROR_BLANK, Me.lblTargetIntegrityLoginID.Text), MsgBoxStyle.Exclamation, Me.Text)
             Return False
         End If
         If Me.cboIntegrityDatabaseName.Text = String.Empty Then

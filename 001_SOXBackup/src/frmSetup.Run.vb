@@ -654,29 +654,29 @@ Partial Public Class frmSetup
                                 If session.DataIntegrity(clean, credentials, AddressOf FastCheckCallback, testResults) Then
                                     LogIntegrityErrors(integrityCheckFile)
                                     ' Copy the log file with the dirty records to the archive if the log file exists
-                                    Dim sLocalDictionaryFile, cryptoDictionary As String
+                                    Dim sIntegrityLogCopy, sIntegrityLogName As String
                                     ' The name is the org ID, "_DIC_" and TodaysDate as
                                     ' yyyy_MM_dd, so org ABC gives "ABC_DIC_yyyy_MM_dd.log" with
                                     ' that day's digits.
-                                    cryptoDictionary = OrgIDs(i) & "_DIC_" & Format(_mySettings.TodaysDate, "yyyy_MM_dd") & ".log"
+                                    sIntegrityLogName = OrgIDs(i) & "_DIC_" & Format(_mySettings.TodaysDate, "yyyy_MM_dd") & ".log"
                                     timer.Stop()
                                     _myTools.LogIt(String.Format(My.Resources.MSG_DIC_COMPLETED, OrgIDs(i), _myTools.ElapsedTime(timer)), EventLogEntryType.Information)
-                                    sLocalDictionaryFile = _myTools.AppendPath(_mySettings.WorkingFolder, cryptoDictionary)
+                                    sIntegrityLogCopy = _myTools.AppendPath(_mySettings.WorkingFolder, sIntegrityLogName)
                                     If System.IO.File.Exists(integrityCheckFile) Then
-                                        If System.IO.File.Exists(sLocalDictionaryFile) Then
-                                            File.Delete(sLocalDictionaryFile)
+                                        If System.IO.File.Exists(sIntegrityLogCopy) Then
+                                            File.Delete(sIntegrityLogCopy)
                                         End If
-                                        System.IO.File.Copy(integrityCheckFile, sLocalDictionaryFile, True)
+                                        System.IO.File.Copy(integrityCheckFile, sIntegrityLogCopy, True)
                                         If Not String.IsNullOrEmpty(_mySettings.IntegrityLogPath) Then
-                                            sLocalDictionaryFile = _myTools.AppendPath(_mySettings.IntegrityLogPath, cryptoDictionary)
-                                            If System.IO.File.Exists(sLocalDictionaryFile) Then
-                                                File.Delete(sLocalDictionaryFile)
+                                            sIntegrityLogCopy = _myTools.AppendPath(_mySettings.IntegrityLogPath, sIntegrityLogName)
+                                            If System.IO.File.Exists(sIntegrityLogCopy) Then
+                                                File.Delete(sIntegrityLogCopy)
                                             End If
-                                            System.IO.File.Copy(integrityCheckFile, sLocalDictionaryFile, True)
+                                            System.IO.File.Copy(integrityCheckFile, sIntegrityLogCopy, True)
                                             ' The attachment is the copy in IntegrityLogPath when
                                             ' one is set. Otherwise it is the original check file,
                                             ' never the copy in WorkingFolder.
-                                            _attachments.Add(sLocalDictionaryFile)
+                                            _attachments.Add(sIntegrityLogCopy)
                                         Else
                                             _attachments.Add(integrityCheckFile)
                                         End If
@@ -700,23 +700,23 @@ Partial Public Class frmSetup
                         If _myTools.FastDataIntegrity(clean, credentials, AddressOf FastCheckCallback, testResults) Then
                             LogIntegrityErrors(testResults)
                             ' Copy the log file with the dirty records to the archive if the log file exists
-                            Dim sLocalDictionaryFile, cryptoDictionary As String
-                            cryptoDictionary = OrgIDs(i) & "_DIC_" & Format(_mySettings.TodaysDate, "yyyy_MM_dd") & ".log"
+                            Dim sIntegrityLogCopy, sIntegrityLogName As String
+                            sIntegrityLogName = OrgIDs(i) & "_DIC_" & Format(_mySettings.TodaysDate, "yyyy_MM_dd") & ".log"
                             timer.Stop()
                             _myTools.LogIt(String.Format(My.Resources.MSG_DIC_COMPLETED, OrgIDs(i), _myTools.ElapsedTime(timer)), EventLogEntryType.Information)
-                            sLocalDictionaryFile = _myTools.AppendPath(_mySettings.WorkingFolder, cryptoDictionary)
+                            sIntegrityLogCopy = _myTools.AppendPath(_mySettings.WorkingFolder, sIntegrityLogName)
                             If System.IO.File.Exists(integrityCheckFile) Then
-                                If System.IO.File.Exists(sLocalDictionaryFile) Then
-                                    File.Delete(sLocalDictionaryFile)
+                                If System.IO.File.Exists(sIntegrityLogCopy) Then
+                                    File.Delete(sIntegrityLogCopy)
                                 End If
-                                System.IO.File.Copy(integrityCheckFile, sLocalDictionaryFile, True)
+                                System.IO.File.Copy(integrityCheckFile, sIntegrityLogCopy, True)
                                 If Not String.IsNullOrEmpty(_mySettings.IntegrityLogPath) Then
-                                    sLocalDictionaryFile = _myTools.AppendPath(_mySettings.IntegrityLogPath, cryptoDictionary)
-                                    If System.IO.File.Exists(sLocalDictionaryFile) Then
-                                        File.Delete(sLocalDictionaryFile)
+                                    sIntegrityLogCopy = _myTools.AppendPath(_mySettings.IntegrityLogPath, sIntegrityLogName)
+                                    If System.IO.File.Exists(sIntegrityLogCopy) Then
+                                        File.Delete(sIntegrityLogCopy)
                                     End If
-                                    System.IO.File.Copy(integrityCheckFile, sLocalDictionaryFile, True)
-                                    _attachments.Add(sLocalDictionaryFile)
+                                    System.IO.File.Copy(integrityCheckFile, sIntegrityLogCopy, True)
+                                    _attachments.Add(sIntegrityLogCopy)
                                 Else
                                     _attachments.Add(integrityCheckFile)
                                 End If

@@ -225,8 +225,8 @@ Partial Public Class frmSetup
 
         'integrity check
         chkDataIntegrity.Checked = _mySettings.IntegrityCheck
-        txtDaysToKeepIntegirtyLogs.Text = _mySettings.NumberOfDaysToKeepIntegrityCheckLogs
-        txtDaysToKeepIntegirtyLogs.Tag = txtDaysToKeepIntegirtyLogs.Text
+        txtDaysToKeepIntegrityLogs.Text = _mySettings.NumberOfDaysToKeepIntegrityCheckLogs
+        txtDaysToKeepIntegrityLogs.Tag = txtDaysToKeepIntegrityLogs.Text
 
         cboIntegrityCompany_Add.Text = String.Empty
         ClearFastDbCheckSettings()
@@ -312,7 +312,7 @@ Partial Public Class frmSetup
             Return False
         Else
             If txtServerLoginID.Text = String.Empty Then
-                MsgBox(String.Format(My.Resources.ERROR_BLANK, lblTargetlLoginID.Text), MsgBoxStyle.Exclamation, Text)
+                MsgBox(String.Format(My.Resources.ERROR_BLANK, lblTargetLoginID.Text), MsgBoxStyle.Exclamation, Text)
                 Return False
             Else
                 If cboDatabaseName.Text = String.Empty Then

@@ -84,13 +84,13 @@ Partial Public Class frmSetup
 
     Private Sub btnIntegrityLogPath_Click(sender As Object, e As EventArgs) Handles btnIntegrityLogPath.Click
 
-        Dim sTtlLb1 As String = lblIntegrityLogPath.Text
-        Dim sTtlText As String = txtIntegrityLogPath.Text
+        Dim sLabel As String = lblIntegrityLogPath.Text
+        Dim sFolder As String = txtIntegrityLogPath.Text
 
-        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sTtlLb1, sTtlText)
+        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sLabel, sFolder)
 
-        txtIntegrityLogPath.Text = sTtlText
-        lblIntegrityLogPath.Text = sTtlLb1
+        txtIntegrityLogPath.Text = sFolder
+        lblIntegrityLogPath.Text = sLabel
 
         ' An empty path keeps the text the box had before browsing.
         Select Case sValue.Length
@@ -122,16 +122,16 @@ Partial Public Class frmSetup
 
     'User is selecting a directory to be saved from shared drive
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles btnSharedFolder.Click
+    Private Sub btnSharedFolder_Click(sender As Object, e As EventArgs) Handles btnSharedFolder.Click
 
-        Dim sTtlLb1 As String = lblSharedFolderSelect.Text
-        Dim sTtlText As String = txtSharedFolderSelect_Add.Text
+        Dim sLabel As String = lblSharedFolderSelect.Text
+        Dim sFolder As String = txtSharedFolderSelect_Add.Text
 
-        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sTtlLb1, sTtlText)
+        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sLabel, sFolder)
 
         'Put text back in to Textboxes for if check
-        txtSharedFolderSelect_Add.Text = sTtlText
-        lblSharedFolderSelect.Text = sTtlLb1
+        txtSharedFolderSelect_Add.Text = sFolder
+        lblSharedFolderSelect.Text = sLabel
 
         Select Case sValue.Length
             Case 0
@@ -454,13 +454,13 @@ Partial Public Class frmSetup
 
     Private Sub btnTargetFolder_Click(sender As Object, e As EventArgs) Handles btnTargetFolder.Click
 
-        Dim sTtlLb1 As String = lblTargetFolder.Text
-        Dim sTtlText As String = txtTargetFolder.Text
+        Dim sLabel As String = lblTargetFolder.Text
+        Dim sFolder As String = txtTargetFolder.Text
 
-        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sTtlLb1, sTtlText)
+        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sLabel, sFolder)
 
-        txtTargetFolder.Text = sTtlText
-        lblTargetFolder.Text = sTtlLb1
+        txtTargetFolder.Text = sFolder
+        lblTargetFolder.Text = sLabel
 
         Select Case sValue.Length
             Case 0
@@ -477,7 +477,7 @@ Partial Public Class frmSetup
 
     Private Sub chkDataIntegrity_CheckedChanged()
         gpbIntegrity.Enabled = chkDataIntegrity.Checked
-        txtDaysToKeepIntegirtyLogs.Enabled = chkDataIntegrity.Checked
+        txtDaysToKeepIntegrityLogs.Enabled = chkDataIntegrity.Checked
     End Sub
 
     Private Sub chkDataIntegrity_CheckedChanged(sender As Object, e As EventArgs) Handles chkDataIntegrity.CheckedChanged
@@ -520,7 +520,7 @@ Partial Public Class frmSetup
 
     Private Shared Sub SetListValues(ByRef list As ListBox, sList As String)
 
-        Dim za() As String  ' Array to receive split strings
+        Dim aryItems() As String  ' Array to receive split strings
 
         'Confirm characters in the input string
         list.Items.Clear()
@@ -530,11 +530,11 @@ Partial Public Class frmSetup
         If sList <> "" Then
             ' Items are split on commas with no trimming, so "A, B" gives " B" with a leading
             ' space.
-            za = sList.Split(CType(",", Char))
+            aryItems = sList.Split(","c)
 
-            For index As Integer = 0 To za.Length - 1
+            For index As Integer = 0 To aryItems.Length - 1
 
-                list.Items.Insert(CInt(index), CStr(za(index)))
+                list.Items.Insert(index, aryItems(index))
 
             Next
             'Select last item inserted into list
@@ -676,13 +676,13 @@ Partial Public Class frmSetup
 
     Private Sub btnWorkingFolder_Click(sender As Object, e As EventArgs) Handles btnWorkingFolder.Click
 
-        Dim sTtlLb1 As String = lblWorkingFolder.Text
-        Dim sTtlText As String = txtWorkingFolder.Text
+        Dim sLabel As String = lblWorkingFolder.Text
+        Dim sFolder As String = txtWorkingFolder.Text
 
-        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sTtlLb1, sTtlText)
+        Dim sValue As String = BrowseDirectorysOnly.BrowseForFolder(Me, sLabel, sFolder)
 
-        txtWorkingFolder.Text = sTtlText
-        lblWorkingFolder.Text = sTtlLb1
+        txtWorkingFolder.Text = sFolder
+        lblWorkingFolder.Text = sLabel
 
         Select Case sValue.Length
             Case 0
@@ -777,7 +777,7 @@ Partial Public Class frmSetup
             _mySettings.IntegrityCheck = chkDataIntegrity.Checked
             _mySettings.IntegrityCompany = GetListValues(lstIntegrityCompany)
             _mySettings.IntegrityLogPath = txtIntegrityLogPath.Text
-            _mySettings.NumberOfDaysToKeepIntegrityCheckLogs = CInt(txtDaysToKeepIntegirtyLogs.Text)
+            _mySettings.NumberOfDaysToKeepIntegrityCheckLogs = CInt(txtDaysToKeepIntegrityLogs.Text)
 
             'Ftp Tab
             _mySettings.FtpFiles = chkFtpUpload.Checked

@@ -42,7 +42,7 @@ Partial Class frmSetup
     Me.lblAccpacRestoreAsDB = New System.Windows.Forms.Label()
     Me.lblTargetServer = New System.Windows.Forms.Label()
     Me.cboServerName = New System.Windows.Forms.ComboBox()
-    Me.lblTargetlLoginID = New System.Windows.Forms.Label()
+    Me.lblTargetLoginID = New System.Windows.Forms.Label()
     Me.txtServerLoginID = New System.Windows.Forms.TextBox()
     Me.cboDatabaseName = New System.Windows.Forms.ComboBox()
     Me.lblDatabase = New System.Windows.Forms.Label()
@@ -97,8 +97,8 @@ Partial Class frmSetup
     Me.lblSQLServer = New System.Windows.Forms.Label()
     Me.TabIntegrity = New System.Windows.Forms.TabPage()
     Me.lblIntegrityLogs = New System.Windows.Forms.Label()
-    Me.lblDaysToKeepIntegirtyLogs = New System.Windows.Forms.Label()
-    Me.txtDaysToKeepIntegirtyLogs = New System.Windows.Forms.TextBox()
+    Me.lblDaysToKeepIntegrityLogs = New System.Windows.Forms.Label()
+    Me.txtDaysToKeepIntegrityLogs = New System.Windows.Forms.TextBox()
     Me.chkDataIntegrity = New System.Windows.Forms.CheckBox()
     Me.gpbIntegrity = New System.Windows.Forms.GroupBox()
     Me.grpFastDBCheckTarget = New System.Windows.Forms.GroupBox()
@@ -106,13 +106,13 @@ Partial Class frmSetup
     Me.grpFastDBCheckCredentials = New System.Windows.Forms.GroupBox()
     Me.lblTargetIntegrityServer = New System.Windows.Forms.Label()
     Me.cboIntegrityServerName = New System.Windows.Forms.ComboBox()
-    Me.lblTargetlIntegrityLoginID = New System.Windows.Forms.Label()
+    Me.lblTargetIntegrityLoginID = New System.Windows.Forms.Label()
     Me.txtIntegrityServerLoginID = New System.Windows.Forms.TextBox()
     Me.cboIntegrityDatabaseName = New System.Windows.Forms.ComboBox()
     Me.lblIntegrityDatabase = New System.Windows.Forms.Label()
     Me.btnIntegrityServerSignonTest = New System.Windows.Forms.Button()
     Me.txtIntegrityServerPassword = New System.Windows.Forms.TextBox()
-    Me.Label9 = New System.Windows.Forms.Label()
+    Me.lblIntegrityServerPassword = New System.Windows.Forms.Label()
     Me.btnIntegrityAccpacDB_New = New System.Windows.Forms.Button()
     Me.chkUseFastDbCheck = New System.Windows.Forms.CheckBox()
     Me.lblIntegrityDB = New System.Windows.Forms.Label()
@@ -134,7 +134,7 @@ Partial Class frmSetup
     Me.lblFtpPort = New System.Windows.Forms.Label()
     Me.cboFileSizeUOM = New System.Windows.Forms.ComboBox()
     Me.txtFileSize = New System.Windows.Forms.TextBox()
-    Me.Label2 = New System.Windows.Forms.Label()
+    Me.lblFileSize = New System.Windows.Forms.Label()
     Me.btnFtpTest = New System.Windows.Forms.Button()
     Me.lblFtpDelay1 = New System.Windows.Forms.Label()
     Me.lblFtpRetries1 = New System.Windows.Forms.Label()
@@ -572,7 +572,7 @@ Partial Class frmSetup
     Me.grpFastDBLoadCredentials.Controls.Add(Me.lblAccpacRestoreAsDB)
     Me.grpFastDBLoadCredentials.Controls.Add(Me.lblTargetServer)
     Me.grpFastDBLoadCredentials.Controls.Add(Me.cboServerName)
-    Me.grpFastDBLoadCredentials.Controls.Add(Me.lblTargetlLoginID)
+    Me.grpFastDBLoadCredentials.Controls.Add(Me.lblTargetLoginID)
     Me.grpFastDBLoadCredentials.Controls.Add(Me.txtServerLoginID)
     Me.grpFastDBLoadCredentials.Controls.Add(Me.cboDatabaseName)
     Me.grpFastDBLoadCredentials.Controls.Add(Me.lblDatabase)
@@ -627,15 +627,15 @@ Partial Class frmSetup
     Me.cboServerName.Sorted = True
     Me.cboServerName.TabIndex = 1
     '
-    'lblTargetlLoginID
+    'lblTargetLoginID
     '
-    Me.lblTargetlLoginID.AutoSize = True
-    Me.lblTargetlLoginID.Location = New System.Drawing.Point(6, 48)
-    Me.lblTargetlLoginID.Name = "lblTargetlLoginID"
-    Me.lblTargetlLoginID.Size = New System.Drawing.Size(57, 16)
-    Me.lblTargetlLoginID.TabIndex = 2
-    Me.lblTargetlLoginID.Text = "Login ID"
-    Me.lblTargetlLoginID.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+    Me.lblTargetLoginID.AutoSize = True
+    Me.lblTargetLoginID.Location = New System.Drawing.Point(6, 48)
+    Me.lblTargetLoginID.Name = "lblTargetLoginID"
+    Me.lblTargetLoginID.Size = New System.Drawing.Size(57, 16)
+    Me.lblTargetLoginID.TabIndex = 2
+    Me.lblTargetLoginID.Text = "Login ID"
+    Me.lblTargetLoginID.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
     '
     'txtServerLoginID
     '
@@ -1237,8 +1237,8 @@ Partial Class frmSetup
     'TabIntegrity
     '
     Me.TabIntegrity.Controls.Add(Me.lblIntegrityLogs)
-    Me.TabIntegrity.Controls.Add(Me.lblDaysToKeepIntegirtyLogs)
-    Me.TabIntegrity.Controls.Add(Me.txtDaysToKeepIntegirtyLogs)
+    Me.TabIntegrity.Controls.Add(Me.lblDaysToKeepIntegrityLogs)
+    Me.TabIntegrity.Controls.Add(Me.txtDaysToKeepIntegrityLogs)
     Me.TabIntegrity.Controls.Add(Me.chkDataIntegrity)
     Me.TabIntegrity.Controls.Add(Me.gpbIntegrity)
     Me.TabIntegrity.Location = New System.Drawing.Point(4, 22)
@@ -1259,24 +1259,24 @@ Partial Class frmSetup
     Me.lblIntegrityLogs.TabIndex = 3
     Me.lblIntegrityLogs.Text = "(0 - 999, 0 for Indefinitely)"
     '
-    'lblDaysToKeepIntegirtyLogs
+    'lblDaysToKeepIntegrityLogs
     '
-    Me.lblDaysToKeepIntegirtyLogs.AutoSize = True
-    Me.lblDaysToKeepIntegirtyLogs.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-    Me.lblDaysToKeepIntegirtyLogs.Location = New System.Drawing.Point(215, 12)
-    Me.lblDaysToKeepIntegirtyLogs.Name = "lblDaysToKeepIntegirtyLogs"
-    Me.lblDaysToKeepIntegirtyLogs.Size = New System.Drawing.Size(277, 16)
-    Me.lblDaysToKeepIntegirtyLogs.TabIndex = 1
-    Me.lblDaysToKeepIntegirtyLogs.Text = "Number of Days to Keep Integrity Check Logs"
+    Me.lblDaysToKeepIntegrityLogs.AutoSize = True
+    Me.lblDaysToKeepIntegrityLogs.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.lblDaysToKeepIntegrityLogs.Location = New System.Drawing.Point(215, 12)
+    Me.lblDaysToKeepIntegrityLogs.Name = "lblDaysToKeepIntegrityLogs"
+    Me.lblDaysToKeepIntegrityLogs.Size = New System.Drawing.Size(277, 16)
+    Me.lblDaysToKeepIntegrityLogs.TabIndex = 1
+    Me.lblDaysToKeepIntegrityLogs.Text = "Number of Days to Keep Integrity Check Logs"
     '
-    'txtDaysToKeepIntegirtyLogs
+    'txtDaysToKeepIntegrityLogs
     '
-    Me.txtDaysToKeepIntegirtyLogs.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-    Me.txtDaysToKeepIntegirtyLogs.Location = New System.Drawing.Point(498, 9)
-    Me.txtDaysToKeepIntegirtyLogs.MaxLength = 3
-    Me.txtDaysToKeepIntegirtyLogs.Name = "txtDaysToKeepIntegirtyLogs"
-    Me.txtDaysToKeepIntegirtyLogs.Size = New System.Drawing.Size(55, 22)
-    Me.txtDaysToKeepIntegirtyLogs.TabIndex = 2
+    Me.txtDaysToKeepIntegrityLogs.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.txtDaysToKeepIntegrityLogs.Location = New System.Drawing.Point(498, 9)
+    Me.txtDaysToKeepIntegrityLogs.MaxLength = 3
+    Me.txtDaysToKeepIntegrityLogs.Name = "txtDaysToKeepIntegrityLogs"
+    Me.txtDaysToKeepIntegrityLogs.Size = New System.Drawing.Size(55, 22)
+    Me.txtDaysToKeepIntegrityLogs.TabIndex = 2
     '
     'chkDataIntegrity
     '
@@ -1340,13 +1340,13 @@ Partial Class frmSetup
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.lblTargetIntegrityServer)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.cboIntegrityServerName)
-    Me.grpFastDBCheckCredentials.Controls.Add(Me.lblTargetlIntegrityLoginID)
+    Me.grpFastDBCheckCredentials.Controls.Add(Me.lblTargetIntegrityLoginID)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.txtIntegrityServerLoginID)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.cboIntegrityDatabaseName)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.lblIntegrityDatabase)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.btnIntegrityServerSignonTest)
     Me.grpFastDBCheckCredentials.Controls.Add(Me.txtIntegrityServerPassword)
-    Me.grpFastDBCheckCredentials.Controls.Add(Me.Label9)
+    Me.grpFastDBCheckCredentials.Controls.Add(Me.lblIntegrityServerPassword)
     Me.grpFastDBCheckCredentials.Location = New System.Drawing.Point(7, 96)
     Me.grpFastDBCheckCredentials.Name = "grpFastDBCheckCredentials"
     Me.grpFastDBCheckCredentials.Size = New System.Drawing.Size(470, 133)
@@ -1377,16 +1377,16 @@ Partial Class frmSetup
     Me.cboIntegrityServerName.Sorted = True
     Me.cboIntegrityServerName.TabIndex = 1
     '
-    'lblTargetlIntegrityLoginID
+    'lblTargetIntegrityLoginID
     '
-    Me.lblTargetlIntegrityLoginID.AutoSize = True
-    Me.lblTargetlIntegrityLoginID.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-    Me.lblTargetlIntegrityLoginID.Location = New System.Drawing.Point(6, 48)
-    Me.lblTargetlIntegrityLoginID.Name = "lblTargetlIntegrityLoginID"
-    Me.lblTargetlIntegrityLoginID.Size = New System.Drawing.Size(57, 16)
-    Me.lblTargetlIntegrityLoginID.TabIndex = 2
-    Me.lblTargetlIntegrityLoginID.Text = "Login ID"
-    Me.lblTargetlIntegrityLoginID.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+    Me.lblTargetIntegrityLoginID.AutoSize = True
+    Me.lblTargetIntegrityLoginID.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.lblTargetIntegrityLoginID.Location = New System.Drawing.Point(6, 48)
+    Me.lblTargetIntegrityLoginID.Name = "lblTargetIntegrityLoginID"
+    Me.lblTargetIntegrityLoginID.Size = New System.Drawing.Size(57, 16)
+    Me.lblTargetIntegrityLoginID.TabIndex = 2
+    Me.lblTargetIntegrityLoginID.Text = "Login ID"
+    Me.lblTargetIntegrityLoginID.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
     '
     'txtIntegrityServerLoginID
     '
@@ -1445,16 +1445,16 @@ Partial Class frmSetup
     Me.txtIntegrityServerPassword.Size = New System.Drawing.Size(199, 22)
     Me.txtIntegrityServerPassword.TabIndex = 5
     '
-    'Label9
+    'lblIntegrityServerPassword
     '
-    Me.Label9.AutoSize = True
-    Me.Label9.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-    Me.Label9.Location = New System.Drawing.Point(6, 78)
-    Me.Label9.Name = "Label9"
-    Me.Label9.Size = New System.Drawing.Size(68, 16)
-    Me.Label9.TabIndex = 4
-    Me.Label9.Text = "Password"
-    Me.Label9.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+    Me.lblIntegrityServerPassword.AutoSize = True
+    Me.lblIntegrityServerPassword.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.lblIntegrityServerPassword.Location = New System.Drawing.Point(6, 78)
+    Me.lblIntegrityServerPassword.Name = "lblIntegrityServerPassword"
+    Me.lblIntegrityServerPassword.Size = New System.Drawing.Size(68, 16)
+    Me.lblIntegrityServerPassword.TabIndex = 4
+    Me.lblIntegrityServerPassword.Text = "Password"
+    Me.lblIntegrityServerPassword.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
     '
     'btnIntegrityAccpacDB_New
     '
@@ -1593,7 +1593,7 @@ Partial Class frmSetup
     Me.gpbFtp.Controls.Add(Me.lblFtpPort)
     Me.gpbFtp.Controls.Add(Me.cboFileSizeUOM)
     Me.gpbFtp.Controls.Add(Me.txtFileSize)
-    Me.gpbFtp.Controls.Add(Me.Label2)
+    Me.gpbFtp.Controls.Add(Me.lblFileSize)
     Me.gpbFtp.Controls.Add(Me.btnFtpTest)
     Me.gpbFtp.Controls.Add(Me.lblFtpDelay1)
     Me.gpbFtp.Controls.Add(Me.lblFtpRetries1)
@@ -1704,14 +1704,14 @@ Partial Class frmSetup
     Me.txtFileSize.Size = New System.Drawing.Size(55, 22)
     Me.txtFileSize.TabIndex = 14
     '
-    'Label2
+    'lblFileSize
     '
-    Me.Label2.AutoSize = True
-    Me.Label2.Location = New System.Drawing.Point(15, 184)
-    Me.Label2.Name = "Label2"
-    Me.Label2.Size = New System.Drawing.Size(200, 16)
-    Me.Label2.TabIndex = 13
-    Me.Label2.Text = "Maximum Compressed File Size"
+    Me.lblFileSize.AutoSize = True
+    Me.lblFileSize.Location = New System.Drawing.Point(15, 184)
+    Me.lblFileSize.Name = "lblFileSize"
+    Me.lblFileSize.Size = New System.Drawing.Size(200, 16)
+    Me.lblFileSize.TabIndex = 13
+    Me.lblFileSize.Text = "Maximum Compressed File Size"
     '
     'btnFtpTest
     '
@@ -2383,7 +2383,7 @@ Partial Class frmSetup
     Friend WithEvents txtLog As System.Windows.Forms.TextBox
     Friend WithEvents cboFileSizeUOM As System.Windows.Forms.ComboBox
     Friend WithEvents txtFileSize As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblFileSize As System.Windows.Forms.Label
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents Settings As System.Windows.Forms.TabPage
@@ -2436,7 +2436,7 @@ Partial Class frmSetup
     Private WithEvents txtServerPassword As System.Windows.Forms.TextBox
     Private WithEvents txtServerLoginID As System.Windows.Forms.TextBox
     Private WithEvents lbPassword As System.Windows.Forms.Label
-    Private WithEvents lblTargetlLoginID As System.Windows.Forms.Label
+    Private WithEvents lblTargetLoginID As System.Windows.Forms.Label
     Private WithEvents lblTargetServer As System.Windows.Forms.Label
     Friend WithEvents btnServerSignonTest As System.Windows.Forms.Button
     Friend WithEvents TabSQLDatabases As System.Windows.Forms.TabPage
@@ -2471,12 +2471,12 @@ Partial Class frmSetup
     Friend WithEvents grpFastDBCheckCredentials As System.Windows.Forms.GroupBox
     Private WithEvents lblTargetIntegrityServer As System.Windows.Forms.Label
     Private WithEvents cboIntegrityServerName As System.Windows.Forms.ComboBox
-    Private WithEvents lblTargetlIntegrityLoginID As System.Windows.Forms.Label
+    Private WithEvents lblTargetIntegrityLoginID As System.Windows.Forms.Label
     Private WithEvents txtIntegrityServerLoginID As System.Windows.Forms.TextBox
     Private WithEvents cboIntegrityDatabaseName As System.Windows.Forms.ComboBox
     Private WithEvents lblIntegrityDatabase As System.Windows.Forms.Label
     Friend WithEvents btnIntegrityServerSignonTest As System.Windows.Forms.Button
     Private WithEvents txtIntegrityServerPassword As System.Windows.Forms.TextBox
-    Private WithEvents Label9 As System.Windows.Forms.Label
+    Private WithEvents lblIntegrityServerPassword As System.Windows.Forms.Label
     Friend WithEvents btnIntegrityAccpacDB_New As System.Windows.Forms.Button
 End Class

@@ -32,8 +32,8 @@ Partial Public Class frmSetup
     Friend WithEvents btnStartTaskScheduler As Button
     Friend WithEvents btnCreateScheduledTask As Button
     Friend WithEvents lblIntegrityLogs As Label
-    Friend WithEvents lblDaysToKeepIntegirtyLogs As Label
-    Friend WithEvents txtDaysToKeepIntegirtyLogs As TextBox
+    Friend WithEvents lblDaysToKeepIntegrityLogs As Label
+    Friend WithEvents txtDaysToKeepIntegrityLogs As TextBox
     Friend WithEvents chkFtpEnableSSL As CheckBox
     Friend WithEvents lblFtpProtocol As Label
     Friend WithEvents cboFtpProtocol As ComboBox
@@ -543,11 +543,11 @@ Partial Public Class frmSetup
         cboIntegrityCompany_Add.Text = sIntegrityCompany
     End Sub
 
-    Private Sub NumericBox_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFtpPort.KeyDown, txtFileSize.KeyDown, txtNumberOfArchives.KeyDown, txtDaysToKeepIntegirtyLogs.KeyDown
+    Private Sub NumericBox_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFtpPort.KeyDown, txtFileSize.KeyDown, txtNumberOfArchives.KeyDown, txtDaysToKeepIntegrityLogs.KeyDown
         IsKeyNonNumeric(e.KeyCode)
     End Sub
 
-    Private Sub NumericBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtFtpPort.KeyPress, txtFileSize.KeyPress, txtNumberOfArchives.KeyPress, txtDaysToKeepIntegirtyLogs.KeyPress
+    Private Sub NumericBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtFtpPort.KeyPress, txtFileSize.KeyPress, txtNumberOfArchives.KeyPress, txtDaysToKeepIntegrityLogs.KeyPress
         If _nonNumberEntered = True Then
             e.Handled = True
         End If
@@ -556,7 +556,7 @@ Partial Public Class frmSetup
     ''' <summary>
     ''' A box left blank goes back to the value kept in its Tag.
     ''' </summary>
-    Private Sub CountBox_Leave(sender As Object, e As EventArgs) Handles txtNumberOfArchives.Leave, txtDaysToKeepIntegirtyLogs.Leave
+    Private Sub CountBox_Leave(sender As Object, e As EventArgs) Handles txtNumberOfArchives.Leave, txtDaysToKeepIntegrityLogs.Leave
         Dim box As TextBox = CType(sender, TextBox)
         If box.Text = String.Empty Then
             box.Text = CStr(box.Tag)
