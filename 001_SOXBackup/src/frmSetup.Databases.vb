@@ -35,7 +35,7 @@ Partial Public Class frmSetup
             cboSQLDatabaseName.IntegralHeight = Not cboSQLDatabaseName.IntegralHeight
             ' BeginInvoke posts the error dialog to the message queue, so it appears after the
             ' DropDown handler has returned rather than while the list is opening.
-            BeginInvoke(New ResultProvider(Of DialogResult)(Function() ShowDBLookupError(ex)))
+            BeginInvoke(New Func(Of DialogResult)(Function() ShowDBLookupError(ex)))
         End Try
     End Sub
 
@@ -282,7 +282,7 @@ Partial Public Class frmSetup
         Catch ex As Exception
             cboIntegrityDatabaseName.IntegralHeight = Not cboIntegrityDatabaseName.IntegralHeight
             cboIntegrityDatabaseName.IntegralHeight = Not cboIntegrityDatabaseName.IntegralHeight
-            BeginInvoke(New ResultProvider(Of DialogResult)(Function() ShowDBLookupError(ex)))
+            BeginInvoke(New Func(Of DialogResult)(Function() ShowDBLookupError(ex)))
         End Try
     End Sub
 

@@ -359,8 +359,6 @@ Partial Public Class frmSetup
         Next
     End Sub
 
-    Private Delegate Function ResultProvider(Of T)() As T
-
     Private Function ShowDBLookupError(ex As Exception) As DialogResult
         Return MessageBox.Show(ex.Message, _mySettings.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Function
@@ -528,7 +526,7 @@ Partial Public Class frmSetup
         Catch ex As Exception
             cboDatabaseName.IntegralHeight = Not cboDatabaseName.IntegralHeight
             cboDatabaseName.IntegralHeight = Not cboDatabaseName.IntegralHeight
-            BeginInvoke(New ResultProvider(Of DialogResult)(Function() ShowDBLookupError(ex)))
+            BeginInvoke(New Func(Of DialogResult)(Function() ShowDBLookupError(ex)))
         End Try
     End Sub
 
