@@ -188,8 +188,6 @@ Public Class SOXBackupSettings
 
     Public Property Mode() As String
         Get
-            Dim discard = ProductCode
-
             Return _mstrMode
         End Get
         Set
@@ -211,8 +209,6 @@ Public Class SOXBackupSettings
 
     Public Property SharedFolder() As String
         Get
-            Dim discard = ProductCode
-
             Return _mstrSharedFolder
         End Get
         Set
@@ -427,8 +423,6 @@ Public Class SOXBackupSettings
 
     Public Property IntegrityCheck As Boolean
         Get
-            Dim discard = ProductCode
-
             Return _mbIntegrityCheck
         End Get
         Set
@@ -469,8 +463,6 @@ Public Class SOXBackupSettings
 
     Public Property FtpFiles As Boolean
         Get
-            Dim discard = ProductCode
-
             Return _mbFtpFiles
         End Get
         Set
@@ -753,9 +745,7 @@ Public Class SOXBackupSettings
     <XmlIgnore>
     Public ReadOnly Property DefaultMailSubject As String
         Get
-            Dim mySubject = $"{My.Settings.MAIL_SUBJECT_TASK} {My.Settings.MAIL_SUBJECT_DATETIME} {My.Settings.MAIL_SUBJECT_STATUS}"
-
-            Return mySubject
+            Return $"{My.Settings.MAIL_SUBJECT_TASK} {My.Settings.MAIL_SUBJECT_DATETIME} {My.Settings.MAIL_SUBJECT_STATUS}"
         End Get
     End Property
 
@@ -857,7 +847,7 @@ Public Class SOXBackupSettings
             ' list would be compared with itself. Changed is raised only when an existing entry,
             ' compared by CredentialsComparer, is missing from the new list. A Nothing list throws
             ' ArgumentNullException. The list passed in is kept as given, not copied.
-            Dim differences = _mFastDBLoadSettings.[Except](Value, New CredentialsComparer())
+            Dim differences = _mFastDBLoadSettings.Except(Value, New CredentialsComparer())
 
             Changed = (differences.Count() > 0)
 
@@ -871,7 +861,7 @@ Public Class SOXBackupSettings
         End Get
         Set
             ' Same rule as FastDBLoadSettings: evaluate the difference before replacing the field.
-            Dim differences = _mFastDBCheckSettings.[Except](Value, New CredentialsComparer())
+            Dim differences = _mFastDBCheckSettings.Except(Value, New CredentialsComparer())
 
             Changed = (differences.Count() > 0)
             _mFastDBCheckSettings = Value
@@ -942,7 +932,7 @@ Public Class SOXBackupSettings
         Set
             ' Same ordering rule as the credential lists, using MSSQLDatabaseComparer for
             ' equality.
-            Dim differences = _mMssqlDatabaseSettings.[Except](Value, New MSSQLDatabaseComparer())
+            Dim differences = _mMssqlDatabaseSettings.Except(Value, New MSSQLDatabaseComparer())
 
             Changed = (differences.Count() > 0)
             _mMssqlDatabaseSettings = Value

@@ -141,7 +141,7 @@ Public Class SignOn53
                 Directory.CreateDirectory(myFolderDir)
             Catch ex As Exception
                 Me.LogErrors(ex.Message, EventLogEntryType.Error)
-                _myTools.LogIt(String.Format(My.Resources.ERROR_DBLOAD_FAILED, credentials.Database), EventLogEntryType.[Error])
+                _myTools.LogIt(String.Format(My.Resources.ERROR_DBLOAD_FAILED, credentials.Database), EventLogEntryType.Error)
                 Return False
             End Try
         End If
@@ -157,23 +157,23 @@ Public Class SignOn53
             myConn.Open()
             ' A non-Accpac database is logged here, but the dump still runs.
             If Not Datadict.IsAccpacDatabase(myConn) Then
-                _myTools.LogIt(String.Format(My.Resources.ERROR_NOT_ACCPAC_DB, credentials.Database), EventLogEntryType.[Error])
+                _myTools.LogIt(String.Format(My.Resources.ERROR_NOT_ACCPAC_DB, credentials.Database), EventLogEntryType.Error)
             End If
             Dim myDB As New Database()
 
             If Not myDB.Dump(myConn, String.Format(My.Resources.FAST_DBDUMP_METER_TITLE, credentials.Database), credentials.Database, myFolderDir, credentials.OrgID, LansaTra.DBToolsLib.Dataset.DataFormat.CSV) Then
-                myTimer.[Stop]()
-                _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBDUMP_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+                myTimer.Stop()
+                _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBDUMP_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
                 Return False
             Else
-                myTimer.[Stop]()
+                myTimer.Stop()
                 _myTools.LogIt(String.Format(My.Resources.MSG_FAST_DBDUMP_COMPLETED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
             End If
             Return True
         Catch ex As Exception
-            myTimer.[Stop]()
-            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
-            _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBDUMP_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            myTimer.Stop()
+            Me.LogErrors(ex.Message, EventLogEntryType.Error)
+            _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBDUMP_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
             Return False
         Finally
             If myConn IsNot Nothing Then
@@ -190,9 +190,9 @@ Public Class SignOn53
         ' Lookups use the dictionaries' default case-sensitive keys, unlike DatabaseIDValid.
         ' Company IDs are searched before system IDs. Returns Nothing when the ID is in neither.
         If CompanyOrgIDs.ContainsKey(sOrgId) Then
-            Return CType(CompanyOrgIDs(sOrgId), AccpacCOMAPI.AccpacOrganization)
+            Return CompanyOrgIDs(sOrgId)
         ElseIf SystemOrgIDs.ContainsKey(sOrgId) Then
-            Return CType(SystemOrgIDs(sOrgId), AccpacCOMAPI.AccpacOrganization)
+            Return SystemOrgIDs(sOrgId)
         End If
         Return Nothing
     End Function
@@ -213,7 +213,7 @@ Public Class SignOn53
             myConn.Open()
             ' A load stops here when the target is not an Accpac database.
             If Not Datadict.IsAccpacDatabase(myConn) Then
-                _myTools.LogIt(String.Format(My.Resources.ERROR_NOT_ACCPAC_DB, credentials.Database), EventLogEntryType.[Error])
+                _myTools.LogIt(String.Format(My.Resources.ERROR_NOT_ACCPAC_DB, credentials.Database), EventLogEntryType.Error)
                 Return False
             End If
 
@@ -280,18 +280,18 @@ Public Class SignOn53
 
             Dim myDB As New Database()
             If Not myDB.Load(myConn, String.Format(My.Resources.FAST_DBLOAD_METER_TITLE, credentials.Database), credentials.Database, myFolderDir, credentials.OrgID, credentials.OrgIDRestoreAs, 0) Then
-                myTimer.[Stop]()
-                _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBLOAD_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+                myTimer.Stop()
+                _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBLOAD_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
                 Return False
             Else
-                myTimer.[Stop]()
+                myTimer.Stop()
                 _myTools.LogIt(String.Format(My.Resources.MSG_FAST_DBLOAD_COMPLETED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
             End If
             Return True
         Catch ex As Exception
-            myTimer.[Stop]()
-            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
-            _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBLOAD_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            myTimer.Stop()
+            Me.LogErrors(ex.Message, EventLogEntryType.Error)
+            _myTools.LogIt(String.Format(My.Resources.ERROR_FAST_DBLOAD_FAILED, credentials.Database, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
             Return False
         Finally
             If myConn IsNot Nothing Then
@@ -319,13 +319,13 @@ Public Class SignOn53
             _myTools.LogIt(String.Format(My.Resources.MSG_DBDUMP_STARTED, orgID), EventLogEntryType.Information)
             Directory.CreateDirectory(myFolderDir)
             Session.DumpDatabase(orgID, myFolderDir)
-            myTimer.[Stop]()
+            myTimer.Stop()
             _myTools.LogIt(String.Format(My.Resources.MSG_DBDUMP_COMPLETED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
             Return True
         Catch ex As Exception
-            myTimer.[Stop]()
-            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
-            _myTools.LogIt(String.Format(My.Resources.ERROR_DBDUMP_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            myTimer.Stop()
+            Me.LogErrors(ex.Message, EventLogEntryType.Error)
+            _myTools.LogIt(String.Format(My.Resources.ERROR_DBDUMP_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
             Return False
         End Try
     End Function
@@ -343,13 +343,13 @@ Public Class SignOn53
         Try
             _myTools.LogIt(String.Format(My.Resources.MSG_DBLOAD_STARTED, orgID, credentials.OrgIDRestoreAs), EventLogEntryType.Information)
             Session.LoadDatabase(orgID, credentials.OrgIDRestoreAs, myFolderDir)
-            myTimer.[Stop]()
+            myTimer.Stop()
             _myTools.LogIt(String.Format(My.Resources.MSG_DBLOAD_COMPLETED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Information)
             Return True
         Catch ex As Exception
-            myTimer.[Stop]()
-            Me.LogErrors(ex.Message, EventLogEntryType.[Error])
-            _myTools.LogIt(String.Format(My.Resources.ERROR_SAGE_DBLOAD_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.[Error])
+            myTimer.Stop()
+            Me.LogErrors(ex.Message, EventLogEntryType.Error)
+            _myTools.LogIt(String.Format(My.Resources.ERROR_SAGE_DBLOAD_FAILED, orgID, _myTools.ElapsedTime(myTimer)), EventLogEntryType.Error)
             Return False
         End Try
     End Function

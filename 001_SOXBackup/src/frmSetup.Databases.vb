@@ -247,13 +247,13 @@ Partial Public Class frmSetup
     ''' case.
     ''' </summary>
     Private Shared Sub cboAccpacLoginDB_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cboAccpacLoginDB.KeyPress
-        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(CChar(e.KeyChar))
+        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(e.KeyChar)
     End Sub
     Private Shared Sub cboAccpacDB_add_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cboAccpacDB_add.KeyPress
-        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(CChar(e.KeyChar))
+        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(e.KeyChar)
     End Sub
     Private Shared Sub cboIntegrityCompany_Add_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cboIntegrityCompany_Add.KeyPress
-        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(CChar(e.KeyChar))
+        If Char.IsLetter(e.KeyChar) Then e.KeyChar = Char.ToUpper(e.KeyChar)
     End Sub
 
     Private Sub cboAccpacDB_add_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboAccpacDB_add.SelectedIndexChanged
@@ -509,7 +509,7 @@ Partial Public Class frmSetup
         ArchiveToolStripMenuItem.DropDownItems.Clear()
         ' In VB, comparing a string with = Nothing is true for both Nothing and an empty string,
         ' so either case leaves the menu empty.
-        If _mySettings.TargetFolder = Nothing Or _mySettings.TargetFolder = Nothing Then
+        If _mySettings.TargetFolder = Nothing Then
             Exit Sub
         End If
         If Not IO.Directory.Exists(_mySettings.TargetFolder) Then
@@ -557,7 +557,7 @@ Partial Public Class frmSetup
             If aMenuItem.Name.StartsWith(DecompressMenuItemPrefix) Then
                 Dim sArchiveFolder As String = aMenuItem.Name.Substring(DecompressMenuItemPrefix.Length)
                 ' Any answer other than No goes ahead with the extraction.
-                If MsgBox(String.Format(My.Resources.MSG_DECOMPRESS_ARCHIVE, sArchiveFolder), CType(MsgBoxStyle.YesNo Or MsgBoxStyle.Question, Microsoft.VisualBasic.MsgBoxStyle), _mySettings.ProductName) <> MsgBoxResult.No Then
+                If MsgBox(String.Format(My.Resources.MSG_DECOMPRESS_ARCHIVE, sArchiveFolder), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, _mySettings.ProductName) <> MsgBoxResult.No Then
                     Dim sArchivePath As String = _myTools.AppendPath({_mySettings.TargetFolder, sArchiveFolder})
                     Dim sArchiveDumpFolder As String = _myTools.AppendPath({sArchivePath, "Dump"})
                     Dim sArchiveDownloadFolder As String = _myTools.AppendPath({sArchivePath, "Download"})

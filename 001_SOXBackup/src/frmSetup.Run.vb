@@ -10,10 +10,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class frmSetup
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
 
 
     ''' <summary>
