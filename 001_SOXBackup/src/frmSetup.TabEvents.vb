@@ -288,7 +288,7 @@ Partial Public Class frmSetup
 
 #End Region
 
-#Region "Email Tab Events"
+#Region "FTP and Email Tab Events"
 
     'Test FTP Server
     Private Sub btnFtpTest_Click(sender As Object, e As EventArgs) Handles btnFtpTest.Click
