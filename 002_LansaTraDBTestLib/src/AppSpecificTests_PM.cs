@@ -171,9 +171,9 @@ namespace LansaTra.DBTestLib {
                                     " where h.[ARITEM]!=d.[ARITEM] or h.[UOM]!=d.[UOM] order by d.[OHCODE], d.[CCY]";
 
             performTest(strSql, delegate(SqlDataReader rdr) {
-                var pmMiscCode = rdr.GetString(rdr.GetOrdinal("OHCODE")).TrimEnd();
+                var pmOverheadCode = rdr.GetString(rdr.GetOrdinal("OHCODE")).TrimEnd();
                 var currency = rdr.GetString(rdr.GetOrdinal("CCY")).TrimEnd();
-                cntxt.AppendLine(2, string.Format("Overhead Code {0}: A/R Item No. or Unit of Measure for currency {1} does not match with header.", pmMiscCode, currency));
+                cntxt.AppendLine(2, string.Format("Overhead Code {0}: A/R Item No. or Unit of Measure for currency {1} does not match with header.", pmOverheadCode, currency));
                 return 1;
             });
 

@@ -134,9 +134,9 @@ namespace LansaTra.DBTestLib {
                 sLabel = fk.label;
               else {
                 sLabel = null;
-                TableElement udde = cntxt.lookupTableElement(fk.name);
-                if ((udde != null) && (!String.IsNullOrEmpty(udde.label)))
-                  sLabel = udde.label;
+                TableElement fkTableElement = cntxt.lookupTableElement(fk.name);
+                if ((fkTableElement != null) && (!String.IsNullOrEmpty(fkTableElement.label)))
+                  sLabel = fkTableElement.label;
                 else {
                   sLabel = String.Empty;
                   foreach (ForeignKeyFieldElement fke in fk.foreignKeyFields) {
