@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 root=$(pwd)
 export MONO_IOMAP=all
 
-for project in SOXBackup/SOXBackup.Tests/SOXBackup.Tests.vbproj 002_LansaTraDBTestLib/LansaTraDBTestLib.Tests/LansaTraDBTestLib.Tests.csproj; do
+for project in SOXBackup/SOXBackup.Tests/SOXBackup.Tests.vbproj LansaTraDBTestLib/LansaTraDBTestLib.Tests/LansaTraDBTestLib.Tests.csproj; do
   out=$(dotnet build -nologo -v q "$project" 2>&1) || { echo "$out"; exit 1; }
 done
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
@@ -47,7 +47,7 @@ run() {
   bad=$((bad))
   passed=$((passed + total - bad)); failed=$((failed + bad))
 }
-run mono "$runner" 002_LansaTraDBTestLib/LansaTraDBTestLib.Tests/bin/Debug/net48/LansaTraDBTestLib.Tests.dll
+run mono "$runner" LansaTraDBTestLib/LansaTraDBTestLib.Tests/bin/Debug/net48/LansaTraDBTestLib.Tests.dll
 run xvfb-run -a mono "$runner" SOXBackup/SOXBackup.Tests/bin/Debug/net48/SOXBackup.Tests.dll
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ]
